@@ -1,0 +1,35 @@
+Imports DocumentFormat.OpenXml.Spreadsheet
+Imports Zalrovan.Mos.Mos2016.Core
+
+Public Class Verifier1_2_3
+    Inherits AbstractSpreadsheetVerifier
+    Private Const TargetSheetName As String = "会員種別注文数"
+    Private Const TargetGraphSheetName As String = "会員種別注文数比較グラフ"
+    Protected Overrides Function VerifyInner() As Boolean
+        Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+        Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+        If workSheetIndex < 0 Then Return False
+
+        'Pattern01:データ範囲
+        'Pattern02:フィールド選択
+        Dim workPivotDef As PivotTableDefinition = WorkDocument.GetPivotTableDefinition(workSheetIndex, 0)
+        Dim answerPivotDef As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetIndex, 0)
+        If Not IsSamePivotTableDefinition(workPivotDef, answerPivotDef) Then Return False
+
+        'グラフシートの情報を取得するため、グラフシートを取得します
+        Dim workGraphSheet As Sheet = WorkDocument.GetGraphSheet
+        Dim answerGraphSheet As Sheet = AnswerDocument.GetGraphSheet
+        ' The chart is looked up on the separate graph sheet by name; if the work document
+        ' lacks that sheet, the check fails.
+        Dim intWorkSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetGraphSheetName)
+        Dim intAnswerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetGraphSheetName)
+
+        If intWorkSheetIndex < 0 Then Return False
+
+        ' Only the first bar chart on each graph sheet is compared.
+        If Not IsSameBarChart(WorkDocument.GetBarCharts(intWorkSheetIndex).FirstOrDefault,
+                                 AnswerDocument.GetBarCharts(intAnswerSheetIndex).FirstOrDefault) Then Return False
+
+        Return True
+    End Function
+End Class
