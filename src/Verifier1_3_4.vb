@@ -18,7 +18,7 @@ Public Class Verifier1_3_4
         If workSheetIndex < 0 Then Return False
 
         Dim workSheetProtection As SheetProtection = WorkDocument.GetSheetProtection(workSheetIndex)
-        Dim answerSheetProtection As SheetProtection = AnswerDocument.GetSheetProtection(workSheetIndex)
+        Dim answerSheetProtection As SheetProtection = AnswerDocument.GetSheetProtection(answerSheetIndex)
 
         If IsExistEither(workSheetProtection, answerSheetProtection) Then Return False
 

@@ -53,12 +53,12 @@ Public Class Verifier1_5_4
         If listOriginal.Count <> listOriginalAns.Count Then Return False
 
         ' Only the first pivot cache definition of each sheet is consulted.
-        Dim pcd As PivotCacheDefinition = WorkDocument.GetPivotCacheDefinition(sheetIndex, 0)
-        Dim pcdAns As PivotCacheDefinition = AnswerDocument.GetPivotCacheDefinition(sheetIndexAns, 0)
+        Dim pcd As Spreadsheet.PivotCacheDefinition = WorkDocument.GetPivotCacheDefinition(sheetIndex, 0)
+        Dim pcdAns As Spreadsheet.PivotCacheDefinition = AnswerDocument.GetPivotCacheDefinition(sheetIndexAns, 0)
 
         ' The cache field is found by exact name, so both pivot caches are searched for "部署".
-        Dim cacheField As CacheField = pcd.CacheFields.Elements(Of CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
-        Dim cacheFieldAns As CacheField = pcdAns.CacheFields.Elements(Of CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
+        Dim cacheField As Spreadsheet.CacheField = pcd.CacheFields.Elements(Of Spreadsheet.CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
+        Dim cacheFieldAns As Spreadsheet.CacheField = pcdAns.CacheFields.Elements(Of Spreadsheet.CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
         Dim sharedItems As IEnumerable(Of StringItem) = cacheField.SharedItems.Elements(Of StringItem)()
         Dim sharedItemsAns As IEnumerable(Of StringItem) = cacheFieldAns.SharedItems.Elements(Of StringItem)()
 

@@ -97,7 +97,7 @@ Public Class Verifier3_2_5
 			' Categories are taken as string references and values as number references, each
 			' compared by range text and cached points.
 			If Not IsSameStringReference(workChart.GetFirstChild(Of CategoryAxisData).StringReference, ansChart.GetFirstChild(Of CategoryAxisData).StringReference) Then Return False
-			If Not IsSameNumberReference(workChart.GetFirstChild(Of Values).NumberReference, ansChart.GetFirstChild(Of Values).NumberReference) Then Return False
+			If Not IsSameNumberReference(workChart.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference, ansChart.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference) Then Return False
 		Next
 
 		Return True

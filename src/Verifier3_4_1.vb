@@ -17,7 +17,7 @@ Public Class Verifier3_4_1
 
 		' IsSameCellStyle takes a numeric column, so column D is converted from its letter
 		' first.
-		Dim col As Integer = SpreadsheetDocument.GetColumnNumberFromLetter("D")
+		Dim col As Integer = Mos2016.Core.SpreadsheetDocument.GetColumnNumberFromLetter("D")
 		' Every cell from D2 to D21 must carry the same style as the answer.
 		For i As Integer = 2 To 21
 			If Not IsSameCellStyle(workSheetId, i, col, answerSheetId) Then Return False
@@ -36,7 +36,7 @@ Public Class Verifier3_4_1
 		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 		If workSheetId < 0 Then Return False
 
-		Dim col As Integer = SpreadsheetDocument.GetColumnNumberFromLetter("D")
+		Dim col As Integer = Mos2016.Core.SpreadsheetDocument.GetColumnNumberFromLetter("D")
 
 		'書式設定がリセットされていることの確認
 		If WorkDocument.GetColumn(workSheetId, col).Style IsNot Nothing Then Return False

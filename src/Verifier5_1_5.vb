@@ -8,7 +8,7 @@ Public Class Verifier5_1_5
 	Protected Overrides Function VerifyInner() As Boolean
 		' Reads the Excel registry setting, not the workbook. It passes only when VBAWarnings is
 		' exactly 3.
-		Dim regInfo As RegistoryInfo(Of Integer) = ExcelRegistry(Of Integer).VBAWarnings.GetRegistoryInfo()
+		Dim regInfo As RegistoryInfo(Of Integer) = Excel2016Registry(Of Integer).VBAWarnings.GetRegistoryInfo()
 		If regInfo.Value <> 3 Then Return False
 		Return True
 	End Function
