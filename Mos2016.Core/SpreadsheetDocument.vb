@@ -11,7 +11,7 @@ Imports V = DocumentFormat.OpenXml.Vml
 ''' A workbook file opened read-only through the Open XML SDK, with the getters that the verifiers
 ''' read. Sheet indexes are 0-based, in the order of the workbook's sheets element.
 ''' </summary>
-Public Class SpreadsheetDocument
+Partial Public Class SpreadsheetDocument
     Implements IDisposable
 
     ''' <summary>
@@ -29,151 +29,55 @@ Public Class SpreadsheetDocument
         Document.Dispose()
     End Sub
 
+    ''' <summary>The 1-based column number of a column letter: A is 1.</summary>
     Public Shared Function GetColumnNumberFromLetter(columnLetter As String) As Integer
-        Throw New NotImplementedException()
+        Dim number As Integer = 0
+        For Each letter As Char In columnLetter.ToUpperInvariant()
+            number = number * 26 + (AscW(letter) - AscW("A"c) + 1)
+        Next
+        Return number
     End Function
     Public Shared Function GetColumnLetterFromNumber(columnNumber As Integer) As String
-        Throw New NotImplementedException()
+        Dim letters As String = String.Empty
+        While columnNumber > 0
+            columnNumber -= 1
+            letters = ChrW(AscW("A"c) + columnNumber Mod 26) & letters
+            columnNumber \= 26
+        End While
+        Return letters
     End Function
-    Public Shared Function IsInnerCell(reference As String, cells As List(Of String), flag As Boolean) As Boolean
-        Throw New NotImplementedException()
-    End Function
+    ''' <summary>The 0-based index of the sheet with exactly this name, or -1.</summary>
     Public Function GetSheetIndex(sheetName As String) As Integer
-        Throw New NotImplementedException()
+        Return GetSheetNames().ToList().IndexOf(sheetName)
     End Function
     Public Function GetSheets() As IEnumerable(Of S.Sheet)
-        Throw New NotImplementedException()
+        Return Document.WorkbookPart.Workbook.Sheets.Elements(Of S.Sheet)()
     End Function
     Public Function GetSheetNames() As IEnumerable(Of String)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetGraphSheet() As S.Sheet
-        Throw New NotImplementedException()
+        Return GetSheets().Select(Function(sheet) sheet.Name.Value)
     End Function
     Public Function GetWorkSheet(sheetIndex As Integer) As S.Worksheet
-        Throw New NotImplementedException()
+        Return GetWorkSheetPart(sheetIndex)?.Worksheet
     End Function
+    ''' <summary>The part of a work sheet; Nothing for a chart sheet or an index out of range.</summary>
     Public Function GetWorkSheetPart(sheetIndex As Integer) As WorksheetPart
-        Throw New NotImplementedException()
+        Dim sheet As S.Sheet = GetSheets().ElementAtOrDefault(sheetIndex)
+        If sheet Is Nothing OrElse sheetIndex < 0 Then Return Nothing
+        Return TryCast(Document.WorkbookPart.GetPartById(sheet.Id.Value), WorksheetPart)
     End Function
     Public Function GetRow(sheetIndex As Integer, rowIndex As Integer) As S.Row
-        Throw New NotImplementedException()
+        Return GetWorkSheet(sheetIndex)?.GetFirstChild(Of S.SheetData)()?.Elements(Of S.Row)().FirstOrDefault(Function(row) row.RowIndex IsNot Nothing AndAlso row.RowIndex.Value = rowIndex)
     End Function
+    ''' <summary>The col element that covers the 1-based column, or Nothing.</summary>
     Public Function GetColumn(sheetIndex As Integer, columnIndex As Integer) As S.Column
-        Throw New NotImplementedException()
+        Return GetWorkSheet(sheetIndex)?.Descendants(Of S.Column)().FirstOrDefault(Function(column) column.Min.Value <= columnIndex AndAlso columnIndex <= column.Max.Value)
     End Function
+    ''' <summary>The cell at the 1-based row and column, or Nothing.</summary>
     Public Function GetCell(sheetIndex As Integer, rowIndex As Integer, columnIndex As Integer) As S.Cell
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCellFormat(sheetIndex As Integer, rowIndex As Integer, columnIndex As Integer, flag As Boolean) As S.CellFormat
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCellStyleName(sheetIndex As Integer, rowIndex As Integer, columnIndex As Integer) As String
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCellStyleFormat(styleName As String) As S.CellFormat
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCellStyle(styleName As String) As S.CellStyle
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetNumberingFormat(cellFormat As S.CellFormat) As S.NumberingFormat
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetDifferentialFormat(formatId As Integer) As S.DifferentialFormat
-        Throw New NotImplementedException()
+        Dim reference As String = GetColumnLetterFromNumber(columnIndex) & rowIndex
+        Return GetRow(sheetIndex, rowIndex)?.Elements(Of S.Cell)().FirstOrDefault(Function(cell) cell.CellReference?.Value = reference)
     End Function
     Public Function GetStyleSheet() As S.Stylesheet
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetWorkBookTheme() As D.Theme
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetTables(sheetIndex As Integer) As List(Of S.Table)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetTable(sheetIndex As Integer, tableName As String) As S.Table
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetDefinedNames(sheetIndex As Integer) As IEnumerable(Of S.DefinedName)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetWorkbookProtection() As S.WorkbookProtection
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetSheetProtection(sheetIndex As Integer) As S.SheetProtection
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCalculationProperties() As S.CalculationProperties
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetConnections() As IEnumerable(Of S.Connection)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetExternalLink() As S.ExternalLink
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetConditionalFormatting(sheetIndex As Integer, address As String) As S.ConditionalFormatting
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetConditionalFormattings(sheetIndex As Integer) As IEnumerable(Of S.ConditionalFormatting)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetX14DataValidations(sheetIndex As Integer) As X14.DataValidations
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetPivotTableDefinition(sheetIndex As Integer, pivotIndex As Integer) As S.PivotTableDefinition
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetPivotCacheDefinition(sheetIndex As Integer, pivotIndex As Integer) As S.PivotCacheDefinition
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetPivotTableParts(sheetIndex As Integer) As IEnumerable(Of PivotTablePart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetSlicers(sheetIndex As Integer) As IEnumerable(Of X14.Slicer)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetSlicerCacheDefinition(slicer As X14.Slicer) As X14.SlicerCacheDefinition
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetTimelines(sheetIndex As Integer, index As Integer) As IEnumerable(Of OpenXmlElement)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetCharts(sheetIndex As Integer) As IEnumerable(Of C.Chart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetChartParts(sheetIndex As Integer) As IEnumerable(Of ChartPart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetChartStyleId(chartPart As ChartPart) As String
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetBarCharts(sheetIndex As Integer) As IEnumerable(Of C.BarChart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetLineCharts(sheetIndex As Integer) As IEnumerable(Of C.LineChart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetAreaCharts(sheetIndex As Integer) As IEnumerable(Of C.AreaChart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetPlotAreas(sheetIndex As Integer) As IEnumerable(Of C.PlotArea)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetLegends(sheetIndex As Integer) As List(Of C.Legend)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetTrendLines(lineChart As C.LineChart) As List(Of C.Trendline)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetTwoCellAncor(sheetIndex As Integer, flag As Boolean) As IEnumerable(Of XDR.TwoCellAnchor)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetVmlDrawingParts(sheetIndex As Integer) As IEnumerable(Of VmlDrawingPart)
-        Throw New NotImplementedException()
-    End Function
-    Public Function GetVmlShape(sheetIndex As Integer, shapeIndex As Integer) As V.Shape
-        Throw New NotImplementedException()
+        Return Document.WorkbookPart.WorkbookStylesPart?.Stylesheet
     End Function
 End Class
