@@ -41,6 +41,19 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub MoveResultDataMovesOnlyTheResultFiles()
+        Dim source As DirectoryInfo = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "results_old"))
+        Dim destination As New DirectoryInfo(Path.Combine(Path.GetTempPath(), "results_new"))
+        If destination.Exists Then destination.Delete(True)
+        File.WriteAllText(Path.Combine(source.FullName, "1_WORK.dat"), "result")
+        File.WriteAllText(Path.Combine(source.FullName, "memo.txt"), "memo")
+        FileUtility.MoveResultData(source, destination)
+        Assert.Equal("result", File.ReadAllText(Path.Combine(destination.FullName, "1_WORK.dat")))
+        Assert.False(File.Exists(Path.Combine(source.FullName, "1_WORK.dat")))
+        Assert.True(File.Exists(Path.Combine(source.FullName, "memo.txt")))
+    End Sub
+
+    <Fact>
     Public Sub WriteExceptionAppendsToTheLog()
         LogUtility.WriteException(New InvalidOperationException("test failure"), TraceEventType.Critical, "Main Exception")
         Dim log As String = File.ReadAllText(LogUtility.LogFile.FullName)
