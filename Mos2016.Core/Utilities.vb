@@ -24,7 +24,7 @@ End Class
 ''' data, and the folders under local application data.
 ''' </summary>
 Public NotInheritable Class FileUtility
-    Private Const ApplicationFolderName As String = "Zalrovan\Mos2016\Excel2016Ex"
+    Private Shared ReadOnly ApplicationFolderName As String = Path.Combine("Zalrovan", "Mos2016", "Excel2016Ex")
     Private Const ResultDataPattern As String = "*.dat"
 
     ''' <summary>
