@@ -16,7 +16,6 @@ Imports VS = DocumentFormat.OpenXml.Vml.Spreadsheet
 ''' with the same name.
 ''' </remarks>
 Partial Public MustInherit Class AbstractSpreadsheetVerifier
-    Private _answerOfficeDocument As ClosedXML.Excel.XLWorkbook
 
     ''' <summary>True when exactly one of the two is Nothing: something exists on one side only.</summary>
     Protected Function IsExistEither(work As Object, answer As Object) As Boolean

@@ -21,6 +21,7 @@ Partial Public MustInherit Class AbstractSpreadsheetVerifier
         CurrentCulture
     End Enum
     Private _workOfficeDocument As ClosedXML.Excel.XLWorkbook
+    Private _answerOfficeDocument As ClosedXML.Excel.XLWorkbook
 
     ''' <summary>
     ''' Grades the task: VerifyInner, and VerifyInnerMistake too in practice or where
@@ -38,6 +39,7 @@ Partial Public MustInherit Class AbstractSpreadsheetVerifier
             Return True
         Finally
             _workOfficeDocument?.Dispose()
+            _answerOfficeDocument?.Dispose()
         End Try
     End Function
 
