@@ -198,9 +198,7 @@ Partial Public MustInherit Class AbstractSpreadsheetVerifier
         If element Is Nothing Then Return defaultValue
         Dim value As String = element.GetAttributes().FirstOrDefault(Function(attribute) attribute.LocalName = localName AndAlso String.IsNullOrEmpty(attribute.NamespaceUri)).Value
         If value Is Nothing Then Return defaultValue
-        If value = "true" Then Return "1"
-        If value = "false" Then Return "0"
-        Return value
+        Return NormalizeValue(value)
     End Function
     ''' <summary>True when every listed attribute has the same value on both, Nothing counting as all defaults.</summary>
     Private Shared Function IsSameAttributes(work As OpenXmlElement, answer As OpenXmlElement, defaults As Dictionary(Of String, String)) As Boolean

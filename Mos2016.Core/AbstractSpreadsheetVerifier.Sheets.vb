@@ -296,16 +296,6 @@ Partial Public MustInherit Class AbstractSpreadsheetVerifier
     Private Shared Function GetCellWatches(document As SpreadsheetDocument, sheetName As String) As S.CellWatches
         Return document.GetWorkSheet(document.GetSheetIndex(sheetName))?.GetFirstChild(Of S.CellWatches)()
     End Function
-    ''' <summary>Whether two elements agree in each of these attributes (no namespace), an absent one read as its default.</summary>
-    Private Shared Function IsSameAttributes(work As OpenXmlElement, answer As OpenXmlElement, defaults As Dictionary(Of String, String)) As Boolean
-        Return defaults.All(Function(attribute) GetAttributeText(work, attribute.Key, attribute.Value) = GetAttributeText(answer, attribute.Key, attribute.Value))
-    End Function
-    Private Shared Function GetAttributeText(element As OpenXmlElement, localName As String, defaultValue As String) As String
-        For Each attribute As OpenXmlAttribute In element.GetAttributes()
-            If attribute.LocalName = localName AndAlso String.IsNullOrEmpty(attribute.NamespaceUri) Then Return NormalizeValue(attribute.Value)
-        Next
-        Return defaultValue
-    End Function
     ''' <summary>An attribute value with XML booleans written one way: true and false become 1 and 0.</summary>
     Private Shared Function NormalizeValue(value As String) As String
         If value = "true" Then Return "1"
