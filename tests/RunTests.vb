@@ -1,0 +1,28 @@
+Imports DocumentFormat.OpenXml.Spreadsheet
+Imports Zalrovan.Mos.Mos2016.Core
+
+''' <summary>
+''' What the runs do around the verifiers: the mistake check in each mode.
+''' </summary>
+Public Class RunTests
+    ''' <summary>
+    ''' The learner does 1_1_2 but also changes E25 of 部屋一覧, which its VerifyInnerMistake checks.
+    ''' </summary>
+    Private Shared Sub ChangeTotalCell(project As ProjectRow)
+        Using document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(project.WorkFile.FullName, True)
+            Dim sheet As Sheet = document.WorkbookPart.Workbook.Sheets.Elements(Of Sheet)().First(Function(s) s.Name.Value = "部屋一覧")
+            Dim worksheet As Worksheet = CType(document.WorkbookPart.GetPartById(sheet.Id.Value), DocumentFormat.OpenXml.Packaging.WorksheetPart).Worksheet
+            Dim cell As Cell = worksheet.Descendants(Of Cell)().First(Function(c) c.CellReference.Value = "E25")
+            cell.DataType = CellValues.InlineString
+            cell.CellValue = Nothing
+            cell.InlineString = New InlineString(New Text("changed"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MistakeCheckCountsInPracticeAndNotInARealExam()
+        Assert.False(CourseRun.Practice("1_1_2", True, Sub(task) ChangeTotalCell(task.ProjectRow)))
+        Dim results As Dictionary(Of TaskRow, Boolean) = CourseRun.RealTest(1, Sub(project) If project.Id = "1_1" Then ChangeTotalCell(project))
+        Assert.True(results(CourseRun.FindTask("1_1_2")))
+    End Sub
+End Class
