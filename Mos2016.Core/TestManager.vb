@@ -134,15 +134,17 @@ Public Class TestManager
     Private Sub WriteResultData(results As Dictionary(Of TaskRow, Boolean))
         Dim now As Date = Date.Now
         Dim exam As Integer = CurrentTestContent.Projects.First().Exam
+        ' WORK, Practice and Example are one value: the label is written out so it is always the same.
+        Dim modeName As String = If(CurrentTestContent.TestMode = TestMode.WORK, "WORK", "REAL")
         Dim text As New StringBuilder()
         text.AppendLine(now.ToString("yyyy/MM/dd HH:mm:ss"))
         text.AppendLine(SettingUtility.Instance.UserName)
         text.AppendLine(exam.ToString())
-        text.AppendLine(CurrentTestContent.TestMode.ToString())
+        text.AppendLine(modeName)
         For Each result As KeyValuePair(Of TaskRow, Boolean) In results
             text.AppendLine(String.Format("{0},{1}", result.Key.Id, If(result.Value, "OK", "NG")))
         Next
-        Dim fileName As String = String.Format("{0:yyyyMMddHHmmssfff}_{1}_{2}.dat", now, exam, CurrentTestContent.TestMode)
+        Dim fileName As String = String.Format("{0:yyyyMMddHHmmssfff}_{1}_{2}.dat", now, exam, modeName)
         File.WriteAllText(Path.Combine(FileUtility.GetResultDataDirectory().FullName, fileName), text.ToString(), Encoding.UTF8)
     End Sub
 End Class
