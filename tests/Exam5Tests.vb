@@ -1,0 +1,71 @@
+Imports Zalrovan.Mos.Mos2016.Core
+
+''' <summary>
+''' Exam 5 through the program's own path: each task passes on its model answer and fails on the
+''' start workbook, and a real exam of model answers grades every task correct.
+''' </summary>
+Public Class Exam5Tests
+    ''' <summary>
+    ''' What the learner's Excel does beside the workbook, by task: the macro setting written to the
+    ''' registry (5_1_5), the theme saved to the user's themes folder (5_2_5), and the roster
+    ''' workbook left empty once its sheet is moved into the main workbook (5_5_6).
+    ''' </summary>
+    Private Shared ReadOnly Outside As New Dictionary(Of String, Action) From {
+        {"5_1_5", Sub() Excel2016Registry(Of Integer).VBAWarnings.SetValueToRegistry(3)},
+        {"5_2_5", Sub() WriteFile(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Microsoft", "Templates", "Document Themes", "健康管理用.thmx"))},
+        {"5_5_6", Sub() File.WriteAllBytes(Path.Combine(FileUtility.GetDocumentDirectory(New FileInfo("受験者名簿.xlsx")).FullName, "受験者名簿.xlsx"), New Byte() {})}}
+
+    Private Shared Sub WriteFile(fileName As String)
+        Directory.CreateDirectory(Path.GetDirectoryName(fileName))
+        File.WriteAllText(fileName, "theme")
+    End Sub
+
+    ''' <summary>
+    ''' 5_5_6 has no row: grading it on the intact roster workbook leaves that file open, so the next
+    ''' practice of project 5_5 cannot copy its start files. The real exam grades it on the emptied one.
+    ''' </summary>
+    <Theory>
+    <InlineData("5_1_1")>
+    <InlineData("5_1_2")>
+    <InlineData("5_1_3")>
+    <InlineData("5_1_4")>
+    <InlineData("5_1_5")>
+    <InlineData("5_2_1")>
+    <InlineData("5_2_2")>
+    <InlineData("5_2_3")>
+    <InlineData("5_2_4")>
+    <InlineData("5_2_5")>
+    <InlineData("5_3_1")>
+    <InlineData("5_3_2")>
+    <InlineData("5_3_3")>
+    <InlineData("5_3_4")>
+    <InlineData("5_3_5")>
+    <InlineData("5_4_1")>
+    <InlineData("5_4_2")>
+    <InlineData("5_4_3")>
+    <InlineData("5_4_4")>
+    <InlineData("5_4_5")>
+    <InlineData("5_5_1")>
+    <InlineData("5_5_2")>
+    <InlineData("5_5_3")>
+    <InlineData("5_5_4")>
+    <InlineData("5_5_5")>
+    Public Sub TaskPassesOnTheAnswerAndFailsOnTheStart(taskId As String)
+        Dim learner As Action(Of TaskRow) = Nothing
+        If Outside.ContainsKey(taskId) Then learner = Sub(task) Outside(taskId).Invoke()
+        Assert.True(CourseRun.Practice(taskId, True, learner), "model answer")
+        Assert.False(CourseRun.Practice(taskId, False), "start workbook")
+    End Sub
+
+    <Fact>
+    Public Sub RealExamOfModelAnswersGradesEveryTaskCorrect()
+        Dim results As Dictionary(Of TaskRow, Boolean) = CourseRun.RealTest(5,
+            Sub(project)
+                For Each action As KeyValuePair(Of String, Action) In Outside.Where(Function(pair) pair.Key.StartsWith(project.Id & "_"))
+                    action.Value.Invoke()
+                Next
+            End Sub)
+        Assert.Equal(26, results.Count)
+        Assert.Empty(results.Where(Function(result) Not result.Value).Select(Function(result) result.Key.Id))
+    End Sub
+End Class
