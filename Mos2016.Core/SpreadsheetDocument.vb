@@ -15,11 +15,12 @@ Partial Public Class SpreadsheetDocument
     Implements IDisposable
 
     ''' <summary>
-    ''' Opens the file read-only; the package's failure to open a broken file comes through.
+    ''' Opens a copy of the file in memory, read-only, so that the file stays free for the learner
+    ''' and the next run; the package's failure to open a broken file comes through.
     ''' </summary>
     Public Sub New(file As FileInfo)
         Me.File = file
-        Document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(file.FullName, False)
+        Document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(New MemoryStream(IO.File.ReadAllBytes(file.FullName)), False)
     End Sub
 
     Public ReadOnly Property File As FileInfo

@@ -20,10 +20,6 @@ Public Class Exam5Tests
         File.WriteAllText(fileName, "theme")
     End Sub
 
-    ''' <summary>
-    ''' 5_5_6 has no row: grading it on the intact roster workbook leaves that file open, so the next
-    ''' practice of project 5_5 cannot copy its start files. The real exam grades it on the emptied one.
-    ''' </summary>
     <Theory>
     <InlineData("5_1_1")>
     <InlineData("5_1_2")>
@@ -50,6 +46,7 @@ Public Class Exam5Tests
     <InlineData("5_5_3")>
     <InlineData("5_5_4")>
     <InlineData("5_5_5")>
+    <InlineData("5_5_6")>
     Public Sub TaskPassesOnTheAnswerAndFailsOnTheStart(taskId As String)
         Dim learner As Action(Of TaskRow) = Nothing
         If Outside.ContainsKey(taskId) Then learner = Sub(task) Outside(taskId).Invoke()
