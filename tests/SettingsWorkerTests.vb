@@ -23,6 +23,20 @@ Public Class SettingsWorkerTests
     End Sub
 
     <Fact>
+    Public Sub NumberAsTextIsClearedForPracticeOf4_2_5Only()
+        Dim numberAsText As Excel2016Registry(Of Integer) = Excel2016Registry(Of Integer).NumberAsText
+        numberAsText.SetValueToRegistry(5)
+        Dim duringPractice As Integer = -1
+        CourseRun.Practice("4_2_5", False, Sub(task) duringPractice = numberAsText.GetRegistoryInfo().Value)
+        Assert.Equal(0, duringPractice)
+        Assert.Equal(5, numberAsText.GetRegistoryInfo().Value)
+        Dim duringRealExam As Integer = -1
+        CourseRun.RealTest(4, Sub(project) If project.Id = "4_2" Then duringRealExam = numberAsText.GetRegistoryInfo().Value)
+        Assert.Equal(1, duringRealExam)
+        Assert.Equal(5, numberAsText.GetRegistoryInfo().Value)
+    End Sub
+
+    <Fact>
     Public Sub PracticeLeavesTheUsersChartTemplateAsItWas()
         Dim template As New FileInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Microsoft", "Templates", "Charts", "部屋別集計.crtx"))
         template.Directory.Create()
