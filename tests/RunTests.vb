@@ -2,7 +2,7 @@ Imports DocumentFormat.OpenXml.Spreadsheet
 Imports Zalrovan.Mos.Mos2016.Core
 
 ''' <summary>
-''' What the runs do around the verifiers: the mistake check in each mode.
+''' What the runs do around the verifiers: the trial's limit and the mistake check in each mode.
 ''' </summary>
 Public Class RunTests
     ''' <summary>
@@ -17,6 +17,18 @@ Public Class RunTests
             cell.CellValue = Nothing
             cell.InlineString = New InlineString(New Text("changed"))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrialStartsOnlyExam1()
+        TestManager.Instance.IsTrial = True
+        Try
+            Assert.Throws(Of InvalidOperationException)(Sub() TestManager.Instance.StartPractice(CourseRun.FindTask("2_1_1")))
+            Assert.Throws(Of InvalidOperationException)(Sub() TestManager.Instance.StartRealTest(CourseRun.Projects.Where(Function(p) p.Exam = 5).ToList()))
+            Assert.True(CourseRun.Practice("1_1_1", True))
+        Finally
+            TestManager.Instance.IsTrial = False
+        End Try
     End Sub
 
     <Fact>
