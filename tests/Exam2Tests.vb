@@ -8,10 +8,10 @@ Public Class Exam2Tests
     Public Shared ReadOnly Property Tasks As TheoryData(Of String)
         Get
             Return New TheoryData(Of String) From {
-                "2_1_1", "2_1_2",
+                "2_1_1", "2_1_2", "2_1_3", "2_1_4", "2_1_5",
                 "2_2_1", "2_2_2", "2_2_3", "2_2_4", "2_2_5",
-                "2_3_1", "2_3_2", "2_3_4", "2_3_5", "2_3_6",
-                "2_4_1", "2_4_2", "2_4_5",
+                "2_3_1", "2_3_2", "2_3_3", "2_3_4", "2_3_5", "2_3_6",
+                "2_4_1", "2_4_2", "2_4_3", "2_4_4", "2_4_5",
                 "2_5_1", "2_5_2", "2_5_3", "2_5_4", "2_5_5"}
         End Get
     End Property
@@ -21,5 +21,12 @@ Public Class Exam2Tests
     Public Sub ModelAnswerPassesAndStartFails(taskId As String)
         Assert.True(CourseRun.Practice(taskId, True), "model answer")
         Assert.False(CourseRun.Practice(taskId, False), "start workbook")
+    End Sub
+
+    <Fact>
+    Public Sub RealTestOfModelAnswersGradesEveryTaskCorrect()
+        Dim results As Dictionary(Of TaskRow, Boolean) = CourseRun.RealTest(2)
+        Assert.Equal(26, results.Count)
+        Assert.Empty(results.Where(Function(r) Not r.Value).Select(Function(r) r.Key.Id))
     End Sub
 End Class
