@@ -7,7 +7,7 @@ Imports X15 = DocumentFormat.OpenXml.Office2013.Excel
 Imports VS = DocumentFormat.OpenXml.Vml.Spreadsheet
 
 ''' <summary>
-''' The helpers that compare generic comparisons, and cells: text, values, formulas, styles, fonts and fills.
+''' The generic comparisons, and the helpers that compare cells: text, values, formulas, styles, fonts and fills.
 ''' </summary>
 ''' <remarks>
 ''' Sheet indexes are 0-based, as GetSheetIndex gives them; rows and columns are 1-based. Where a
