@@ -24,14 +24,22 @@ Public Class Application
     ''' <summary>Excel's option to write GETPIVOTDATA for pivot references; on where unset.</summary>
     Public ReadOnly Property GenerateGetPivotData As Boolean
         Get
-            Return CInt(Registry.GetValue("HKEY_CURRENT_USER\" & OptionsKey, "GenerateGetPivotData", 1)) <> 0
+            Return CInt(ReadOption("GenerateGetPivotData", 1)) <> 0
         End Get
     End Property
+
+    ' Opens and closes the Options key for each read: under Mono a key left open keeps the
+    ' process's own copy, and what the learner sets from outside during a run would not be seen.
+    Private Shared Function ReadOption(valueName As String, defaultValue As Object) As Object
+        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(OptionsKey)
+            Return If(key Is Nothing, defaultValue, key.GetValue(valueName, defaultValue))
+        End Using
+    End Function
 
     ' The custom lists are kept in the registry value SmartList: UTF-8 text, a line a list, its
     ' items separated by tabs.
     Private Shared Function ReadCustomLists() As List(Of String())
-        Dim data As Byte() = TryCast(Registry.GetValue("HKEY_CURRENT_USER\" & OptionsKey, "SmartList", Nothing), Byte())
+        Dim data As Byte() = TryCast(ReadOption("SmartList", Nothing), Byte())
         If data Is Nothing Then Return New List(Of String())
         Return Encoding.UTF8.GetString(data).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(line) line.Split(ControlChars.Tab)).ToList()
     End Function
