@@ -9,7 +9,7 @@ Public Class Verifier1_1_3
     ''' Accepted rule formulas: a column F time of 20:00 or later, written with TIME or HOUR,
     ''' with F relative or column-absolute.
     ''' </summary>
-    Private ExpectedList As List(Of String) = New List(Of String)({"F4>=TIME(20,0,0)", "$F4>=TIME(20,0,0)", "HOUR($F4)>=20"})
+    Private ExpectedList As List(Of String) = New List(Of String)({"F4>=TIME(20,0,0)", "$F4>=TIME(20,0,0)", "HOUR(F4)>=20", "HOUR($F4)>=20"})
     Protected Overrides Function VerifyInner() As Boolean
         Dim iWorkSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
         Dim iAnswerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)

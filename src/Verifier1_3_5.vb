@@ -23,9 +23,10 @@ Public Class Verifier1_3_5
         ' Only the number of connections is compared, not their sources or settings.
         If workConnections.Count <> answerConnections.Count Then Return False
 
-        ' Only the first table on each sheet is taken, both for its range and for its style.
+        ' Only the first table on each sheet is taken, both for its range and for its style. A work
+        ' sheet without a table gives Nothing, which fails the comparisons.
         Dim ansTable As Table = AnswerDocument.GetTables(answerSheetIndex)(0)
-        Dim workTable As Table = WorkDocument.GetTables(workSheetIndex)(0)
+        Dim workTable As Table = WorkDocument.GetTables(workSheetIndex).FirstOrDefault()
 
         If Not IsSameTableReference(workTable, ansTable) Then Return False
         If Not IsSameTableStyle(workTable, ansTable) Then Return False

@@ -75,6 +75,10 @@ Public Class Verifier1_4_2
             Dim answerTableList As List(Of Table) = AnswerDocument.GetTables(answerSheetIndex)
             Dim answerTable As Table = answerTableList.FirstOrDefault(Function(t) t.Reference.Value.Equals(TargetAddress))
 
+            If workTable Is Nothing Then
+                Return False
+            End If
+
             Dim workTableColumns As IEnumerable(Of TableColumn) = workTable.TableColumns.Elements(Of TableColumn)
             Dim answerTableColumns As IEnumerable(Of TableColumn) = answerTable.TableColumns.Elements(Of TableColumn)
 
@@ -142,10 +146,11 @@ Public Class Verifier1_4_2
                 Else
 
                     ' DataFormatId is the zero-based index of the column's differential format
-                    ' in the stylesheet's dxf list. For example, 3 selects the fourth entry.
-                    Dim dataFormatId As UInteger = workTableColumn.DataFormatId
-                    Dim diffFormats As IEnumerable(Of DifferentialFormat) = workStyleSheet.DifferentialFormats.Elements(Of DifferentialFormat)
-                    Dim numberFormat As NumberingFormat = diffFormats(CInt(dataFormatId)).Elements(Of NumberingFormat).FirstOrDefault
+                    ' in the stylesheet's dxf list. For example, 3 selects the fourth entry. A
+                    ' column without one has no number format of its own.
+                    Dim dataFormatId As UInt32Value = workTableColumn.DataFormatId
+                    Dim diffFormats As IEnumerable(Of DifferentialFormat) = workStyleSheet.DifferentialFormats?.Elements(Of DifferentialFormat)
+                    Dim numberFormat As NumberingFormat = If(dataFormatId Is Nothing, Nothing, diffFormats(CInt(dataFormatId.Value)).Elements(Of NumberingFormat).FirstOrDefault)
 
                     If numberFormat IsNot Nothing Then
 

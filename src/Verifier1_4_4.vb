@@ -58,6 +58,7 @@ Public Class Verifier1_4_4
     Dim answerTitle As Title = answerChart.Title
 
     If workTitle Is Nothing AndAlso answerTitle Is Nothing Then Return True
+    If IsExistEither(workTitle, answerTitle) Then Return False
 
     Dim workParagraphs As IEnumerable(Of Drawing.Paragraph) = workTitle.Descendants(Of Drawing.Paragraph)()
     Dim answerParagraphs As IEnumerable(Of Drawing.Paragraph) = answerTitle.Descendants(Of Drawing.Paragraph)()
@@ -111,11 +112,12 @@ Public Class Verifier1_4_4
 
     If workTrendline Is Nothing OrElse answerTrendline Is Nothing Then Return False
     If IsSameVal_OpenXmlLeafElement(workTrendline.TrendlineName, answerTrendline.TrendlineName) = False Then Return False
-    ' The trendline type, forward period, R-squared display and equation display must each match.
+    ' The trendline type, forward period, R-squared display and equation display must each match;
+    ' an optional element left out matches only where the other trendline leaves it out too.
     If IsSameVal_OpenXmlSimpleType(workTrendline.TrendlineType.Val, answerTrendline.TrendlineType.Val, Nothing) = False Then Return False
-    If IsSameVal_OpenXmlSimpleType(workTrendline.Forward.Val, answerTrendline.Forward.Val, Nothing) = False Then Return False
-    If IsSameVal_OpenXmlSimpleType(workTrendline.DisplayRSquaredValue.Val, answerTrendline.DisplayRSquaredValue.Val, Nothing) = False Then Return False
-    If IsSameVal_OpenXmlSimpleType(workTrendline.DisplayEquation.Val, answerTrendline.DisplayEquation.Val, Nothing) = False Then Return False
+    If IsSameVal_OpenXmlSimpleType(workTrendline.Forward?.Val, answerTrendline.Forward?.Val, Nothing) = False Then Return False
+    If IsSameVal_OpenXmlSimpleType(workTrendline.DisplayRSquaredValue?.Val, answerTrendline.DisplayRSquaredValue?.Val, Nothing) = False Then Return False
+    If IsSameVal_OpenXmlSimpleType(workTrendline.DisplayEquation?.Val, answerTrendline.DisplayEquation?.Val, Nothing) = False Then Return False
     If IsSameChartShapeProperties(workTrendline, answerTrendline) = False Then Return False
 
     ' Values and categories are read from the series that owns the compared trendline, not from

@@ -59,16 +59,22 @@ Public Class Verifier1_5_4
         ' The cache field is found by exact name, so both pivot caches are searched for "部署".
         Dim cacheField As Spreadsheet.CacheField = pcd.CacheFields.Elements(Of Spreadsheet.CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
         Dim cacheFieldAns As Spreadsheet.CacheField = pcdAns.CacheFields.Elements(Of Spreadsheet.CacheField)().FirstOrDefault(Function(c) c.Name.Value.Equals(FieldName))
-        Dim sharedItems As IEnumerable(Of StringItem) = cacheField.SharedItems.Elements(Of StringItem)()
-        Dim sharedItemsAns As IEnumerable(Of StringItem) = cacheFieldAns.SharedItems.Elements(Of StringItem)()
+        ' An atom is a position among all the field's shared items, blanks and non-text items included.
+        Dim sharedItems As IEnumerable(Of OpenXmlElement) = cacheField.SharedItems.ChildElements
+        Dim sharedItemsAns As IEnumerable(Of OpenXmlElement) = cacheFieldAns.SharedItems.ChildElements
 
         ' Items are paired by selection order. For example, the second selected atom in each
         ' workbook is looked up, and both shared items must agree in text and unused flag.
         For index = 0 To listOriginal.Count - 1
             Dim indexFrom = listOriginal(index)
             Dim indexFromAns = listOriginalAns(index)
-            Dim stringitem As StringItem = sharedItems(indexFrom)
-            Dim stringitemAns As StringItem = sharedItemsAns(indexFromAns)
+            Dim stringitem As StringItem = TryCast(sharedItems(indexFrom), StringItem)
+            Dim stringitemAns As StringItem = TryCast(sharedItemsAns(indexFromAns), StringItem)
+            ' A selected blank or other non-text item matches only the same kind of item.
+            If stringitem Is Nothing OrElse stringitemAns Is Nothing Then
+                If sharedItems(indexFrom)?.LocalName <> sharedItemsAns(indexFromAns)?.LocalName Then Return False
+                Continue For
+            End If
 
             If Not IsSameVal_OpenXmlSimpleType(stringitem.Unused, stringitemAns.Unused, Nothing) Then Return False
             If Not IsSameVal_OpenXmlSimpleType(stringitem.Val, stringitemAns.Val, Nothing) Then Return False

@@ -10,7 +10,7 @@ Public Class Verifier2_4_2
 
     Private Shared _expectedFormulaBaseList As List(Of String)
     ''' <summary>
-    ''' Accepts either criteria order and an absolute column on C or E. Each {0} becomes the row, so
+    ''' Accepts either criteria order with an absolute column on C, on E, on both or on neither. Each {0} becomes the row, so
     ''' row 3 gives IF(AND(C3="故障",E3="○"),"修理","").
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
@@ -20,6 +20,9 @@ Public Class Verifier2_4_2
                 _expectedFormulaBaseList.Add("IF(AND(C{0}=""故障"",E{0}=""○""),""修理"","""")")
                 _expectedFormulaBaseList.Add("IF(AND(E{0}=""○"",C{0}=""故障""),""修理"","""")")
                 _expectedFormulaBaseList.Add("IF(AND($C{0}=""故障"",$E{0}=""○""),""修理"","""")")
+                _expectedFormulaBaseList.Add("IF(AND($E{0}=""○"",$C{0}=""故障""),""修理"","""")")
+                _expectedFormulaBaseList.Add("IF(AND($C{0}=""故障"",E{0}=""○""),""修理"","""")")
+                _expectedFormulaBaseList.Add("IF(AND(C{0}=""故障"",$E{0}=""○""),""修理"","""")")
                 _expectedFormulaBaseList.Add("IF(AND($E{0}=""○"",C{0}=""故障""),""修理"","""")")
                 _expectedFormulaBaseList.Add("IF(AND(E{0}=""○"",$C{0}=""故障""),""修理"","""")")
             End If

@@ -120,6 +120,11 @@ Public Class Verifier2_4_5
             Return False
         End If
 
+        ' Markers without shape properties on both sides match.
+        If workChartShapeProperties Is Nothing Then
+            Return True
+        End If
+
         ' Only the first SolidFill under the marker's shape properties is compared.
         Dim workSolidFill = workChartShapeProperties.Elements(Of SolidFill).FirstOrDefault()
         Dim answerSolidFill = answerChartShapeProperties.Elements(Of SolidFill).FirstOrDefault()
@@ -136,6 +141,10 @@ Public Class Verifier2_4_5
     End Function
 
     Private Function IsSameShapeProperty(ByVal workShapeProperty As Charts.ShapeProperties, ByVal answerShapeProperty As Charts.ShapeProperties) As Boolean
+        If workShapeProperty Is Nothing AndAlso answerShapeProperty Is Nothing Then
+            Return True
+        End If
+
         Dim workSolidFill = workShapeProperty.Elements(Of SolidFill).FirstOrDefault()
         Dim answerSolidFill = answerShapeProperty.Elements(Of SolidFill).FirstOrDefault()
 

@@ -64,7 +64,7 @@ Public Class Verifier2_5_2
         End If
 
         ' 集計方法（合計であればOK）を検証
-        If Me.IsExistEither(workDataConsolidate.Function, answerDataConsolidate.Function) Then
+        If workDataConsolidate.Function IsNot Nothing Then
             If workDataConsolidate.Function.Value <> DataConsolidateFunctionValues.Sum Then
                 Return False
             End If

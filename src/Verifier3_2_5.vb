@@ -27,6 +27,8 @@ Public Class Verifier3_2_5
 		' Only the first chart on each sheet is compared; any further charts are ignored.
 		Dim workChart As Chart = WorkDocument.GetCharts(workSheetId).FirstOrDefault
 		Dim ansChart As Chart = AnswerDocument.GetCharts(answerSheetId).FirstOrDefault
+		' A missing sheet or a sheet without a chart fails.
+		If workChart Is Nothing Then Return False
 
 		'タイトルあり
 		If workChart.Title IsNot Nothing Then Return False
@@ -60,6 +62,9 @@ Public Class Verifier3_2_5
 	''' 横棒グラフかどうか
 	''' </summary>
 	Private Function IsSameBarChart(ByVal work As BarChart, ByVal answer As BarChart) As Boolean
+		' A chart of another type has no bar chart and fails.
+		If work Is Nothing Then Return False
+
 		'横棒かどうか
 		If Not IsSameVal_OpenXmlLeafElement(Of BarDirection)(work.BarDirection, answer.BarDirection) Then
 			Return False
@@ -110,6 +115,7 @@ Public Class Verifier3_2_5
 	Private Function IsSameDataLabels(ByVal work As DataLabels, ByVal answer As DataLabels) As Boolean
 		'両方なし
 		If work Is Nothing AndAlso answer Is Nothing Then Return True
+		If IsExistEither(work, answer) Then Return False
 
 		Return work.InnerXml.Equals(answer.InnerXml)
 	End Function
@@ -121,6 +127,7 @@ Public Class Verifier3_2_5
 	Private Function IsSameStringReference(ByVal work As StringReference, ByVal answer As StringReference) As Boolean
 		'両方なし
 		If work Is Nothing AndAlso answer Is Nothing Then Return True
+		If IsExistEither(work, answer) Then Return False
 
 		'参照範囲が同じなら同じとする
 		If Not work.Formula.Text.Equals(answer.Formula.Text) Then Return False

@@ -25,6 +25,10 @@ Public Class Verifier4_1_5
     '縦棒グラフと折れ線グラフが、それぞれ存在すること
     '縦軸が使用されていること
 
+    If workChart Is Nothing Then
+      Return False
+    End If
+
     If Not IsSameBarChart(workChart.PlotArea.GetFirstChild(Of BarChart), answerChart.PlotArea.GetFirstChild(Of BarChart)) Then
       Return False
     ElseIf Not IsSameLineChart(workChart.PlotArea.GetFirstChild(Of LineChart), answerChart.PlotArea.GetFirstChild(Of LineChart)) Then
@@ -41,6 +45,9 @@ Public Class Verifier4_1_5
   ''' <param name="work">作業中ブック</param>
   ''' <param name="answer">模範解答</param>
   Private Function IsSameBarChart(ByVal work As BarChart, ByVal answer As BarChart) As Boolean
+    If work Is Nothing Then
+      Return False
+    End If
     ' Bar direction and grouping must both match, so turning columns into horizontal bars or
     ' changing clustered to stacked fails.
     If Not IsSameVal_OpenXmlLeafElement(work.BarDirection, answer.BarDirection) Then
@@ -92,6 +99,9 @@ Public Class Verifier4_1_5
   ''' <param name="work">作業中ブック</param>
   ''' <param name="answer">模範解答</param>
   Private Function IsSameLineChart(ByVal work As LineChart, ByVal answer As LineChart) As Boolean
+    If work Is Nothing Then
+      Return False
+    End If
     ' Grouping, marker visibility, smoothing and data labels must all match before the line
     ' series are paired by position, as for the bars.
     If Not IsSameVal_OpenXmlLeafElement(work.Grouping, answer.Grouping) Then
@@ -114,7 +124,7 @@ Public Class Verifier4_1_5
         Dim workAnswer As Marker = workLineChartSeries.GetFirstChild(Of Marker)
         Dim answerAnswer As Marker = answerLineChartSeries.GetFirstChild(Of Marker)
         If answerAnswer IsNot Nothing Then
-          If Not IsSameVal_OpenXmlLeafElement(workAnswer.Symbol, answerAnswer.Symbol) Then
+          If Not IsSameVal_OpenXmlLeafElement(workAnswer?.Symbol, answerAnswer.Symbol) Then
             Return False
           End If
         End If
@@ -147,6 +157,8 @@ Public Class Verifier4_1_5
     ' XML, so any differing attribute or child fails.
     If work Is Nothing AndAlso answer Is Nothing Then
       Return True
+    ElseIf IsExistEither(work, answer) Then
+      Return False
     End If
     Return work.InnerXml.Equals(answer.InnerXml)
   End Function
@@ -158,6 +170,8 @@ Public Class Verifier4_1_5
   Private Function IsSameStringReference(ByVal work As StringReference, ByVal answer As StringReference) As Boolean
     If work Is Nothing AndAlso answer Is Nothing Then
       Return True
+    ElseIf IsExistEither(work, answer) Then
+      Return False
     ElseIf Not work.Formula.Text.Equals(answer.Formula.Text) Then
       Return False
     ElseIf Not IsSameVal_OpenXmlLeafElement(work.StringCache.PointCount, answer.StringCache.PointCount) Then

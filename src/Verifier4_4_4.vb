@@ -53,6 +53,12 @@ Public Class Verifier4_4_4
         Dim answerBarChart As DocumentFormat.OpenXml.Drawing.Charts.BarChart =
             Me.AnswerDocument.GetBarCharts(answerSheetIndex).FirstOrDefault()
 
+        If (workBarChart Is Nothing) Then
+
+            Return False
+
+        End If
+
         ' Descendants searches the whole bar chart element, so one accepted format code anywhere
         ' inside it is enough.
         If (workBarChart.Descendants(Of DocumentFormat.OpenXml.Drawing.Charts.FormatCode).FirstOrDefault(Function(fc) ExpectedList.Contains(fc.Text)) Is Nothing) Then

@@ -47,6 +47,12 @@ Public Class Verifier4_4_5
         Dim answerBarChart As DocumentFormat.OpenXml.Drawing.Charts.BarChart =
             Me.AnswerDocument.GetBarCharts(answerSheetIndex).FirstOrDefault()
 
+        If (workBarChart Is Nothing) Then
+
+            Return False
+
+        End If
+
         ' Elements reads direct children only. These are the labels set for the whole bar chart;
         ' labels set on a single series are not read.
         Dim workDataLabels As DocumentFormat.OpenXml.Drawing.Charts.DataLabels =
@@ -55,44 +61,44 @@ Public Class Verifier4_4_5
             answerBarChart.Elements(Of DocumentFormat.OpenXml.Drawing.Charts.DataLabels)().FirstOrDefault()
 
         ' Legend key, value, category name, series name, percent and bubble size are checked in
-        ' that order. The first flag that differs ends the check.
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowLegendKey), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowLegendKey))) Then
+        ' that order. The first flag that differs ends the check. Without labels every flag is off.
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowLegendKey), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowLegendKey))) Then
 
             Return False
 
         End If
 
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowValue), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowValue))) Then
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowValue), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowValue))) Then
 
             Return False
 
         End If
 
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowCategoryName), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowCategoryName))) Then
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowCategoryName), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowCategoryName))) Then
 
             Return False
 
         End If
 
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowSeriesName), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowSeriesName))) Then
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowSeriesName), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowSeriesName))) Then
 
             Return False
 
         End If
 
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowPercent), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowPercent))) Then
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowPercent), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowPercent))) Then
 
             Return False
 
         End If
 
-        If (Not Me.IsSameBooleanTypeVal(workDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowBubbleSize), _
-                                        answerDataLabels.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowBubbleSize))) Then
+        If (Not Me.IsSameBooleanTypeVal(workDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowBubbleSize), _
+                                        answerDataLabels?.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.ShowBubbleSize))) Then
 
             Return False
 

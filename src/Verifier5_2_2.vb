@@ -36,6 +36,8 @@ Public Class Verifier5_2_2
 		' Only the first cols element is used; it holds the column ranges of the sheet.
 		Dim workShetColumns As Columns = WorkDocument.GetWorkSheet(sheetIndex).Descendants(Of Columns)().FirstOrDefault()
 		Dim answerSheetColumns As Columns = AnswerDocument.GetWorkSheet(answerSheetIndex).Descendants(Of Columns)().FirstOrDefault()
+		' A sheet whose column widths were never changed has no cols element.
+		If workShetColumns Is Nothing Then Return False
 
 		Dim workSheetColumnList As IEnumerable(Of Column) = workShetColumns.Descendants(Of Column)()
 		Dim answerSheetColumnList As IEnumerable(Of Column) = answerSheetColumns.Descendants(Of Column)()

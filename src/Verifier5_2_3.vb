@@ -78,6 +78,7 @@ Public Class Verifier5_2_3
 			' The font and fill are compared only when the answer rule points to a differential
 			' format.
 			If answerRule.FormatId IsNot Nothing Then
+				If workRule.FormatId Is Nothing Then Return False
 				Dim workDifferentialFormat As DifferentialFormat = WorkDocument.GetDifferentialFormat(CType(workRule.FormatId.Value, Integer))
 				Dim answerDifferentialFormat As DifferentialFormat = AnswerDocument.GetDifferentialFormat(CType(answerRule.FormatId.Value, Integer))
 

@@ -18,6 +18,8 @@ Public Class Verifier5_2_4
 		' Only the first chart on each sheet is checked.
 		Dim workChart As Chart = WorkDocument.GetCharts(sheetIndex).FirstOrDefault()
 		Dim answerChart As Chart = AnswerDocument.GetCharts(answerSheetIndex).FirstOrDefault()
+		' A missing sheet or a sheet without a chart fails.
+		If workChart Is Nothing Then Return False
 
 		' The chart must have both a bar part and a line part, each matching the answer.
 		If Not IsSameBarChart(workChart.PlotArea.GetFirstChild(Of BarChart), answerChart.PlotArea.GetFirstChild(Of BarChart)) Then Return False

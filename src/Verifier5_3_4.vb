@@ -56,8 +56,8 @@ Public Class Verifier5_3_4
 
             Dim workTabularSlicerCacheItems As TabularSlicerCacheItems = workSlicerCache.SlicerCacheData.TabularSlicerCache.TabularSlicerCacheItems
             Dim answerTabularSlicerCacheItems As TabularSlicerCacheItems = answerSlicerCache.SlicerCacheData.TabularSlicerCache.TabularSlicerCacheItems
-            ' Only items marked selected count. Atom is an index into the cache field's
-            ' numeric shared items, so atom 3 points to the fourth NumberItem.
+            ' Only items marked selected count. Atom is an index into all the cache field's
+            ' shared items, blanks and text included, so atom 3 points to the fourth item.
             Dim workTabularSlicerCacheItemList As List(Of Integer) = workTabularSlicerCacheItems.Elements(Of TabularSlicerCacheItem).Where(Function(item) item.IsSelected IsNot Nothing AndAlso item.IsSelected.Value).ToList.ConvertAll(Of Integer)(Function(i As TabularSlicerCacheItem) CType(i.Atom.Value, Integer))
             Dim answerTabularSlicerCacheItemList As List(Of Integer) = answerTabularSlicerCacheItems.Elements(Of TabularSlicerCacheItem).Where(Function(item) item.IsSelected IsNot Nothing AndAlso item.IsSelected.Value).ToList.ConvertAll(Of Integer)(Function(i As TabularSlicerCacheItem) CType(i.Atom.Value, Integer))
             ' A different number of selected items fails here, before the loop below reads
@@ -74,18 +74,23 @@ Public Class Verifier5_3_4
 
             Dim workCacheField As DocumentFormat.OpenXml.Spreadsheet.CacheField = workPivotCacheDefinition.CacheFields.Elements(Of DocumentFormat.OpenXml.Spreadsheet.CacheField).FirstOrDefault(Function(c As DocumentFormat.OpenXml.Spreadsheet.CacheField) c.Name.Value.Equals(CStr(workSlicerCache.SourceName)))
             Dim answerCacheField As DocumentFormat.OpenXml.Spreadsheet.CacheField = answerPivotCacheDefinition.CacheFields.Elements(Of DocumentFormat.OpenXml.Spreadsheet.CacheField).FirstOrDefault(Function(c As DocumentFormat.OpenXml.Spreadsheet.CacheField) c.Name.Value.Equals(CStr(answerSlicerCache.SourceName)))
-            Dim workNumberItems As IEnumerable(Of DocumentFormat.OpenXml.Spreadsheet.NumberItem) = workCacheField.SharedItems.Elements(Of DocumentFormat.OpenXml.Spreadsheet.NumberItem)
-            Dim answerNumberItems As IEnumerable(Of DocumentFormat.OpenXml.Spreadsheet.NumberItem) = answerCacheField.SharedItems.Elements(Of DocumentFormat.OpenXml.Spreadsheet.NumberItem)
+            Dim workNumberItems As IEnumerable(Of OpenXmlElement) = workCacheField.SharedItems.ChildElements
+            Dim answerNumberItems As IEnumerable(Of OpenXmlElement) = answerCacheField.SharedItems.ChildElements
             ' Values are compared, not atoms. Atoms 3 and 4 in one file and 0 and 1 in the
             ' other still pass if the shared items behind them hold the same values in the
             ' same order.
             For indexC As Integer = 0 To workTabularSlicerCacheItemList.Count - 1
                 Dim workTableItemNum As Integer = workTabularSlicerCacheItemList(indexC)
                 Dim answerTableItemNum As Integer = answerTabularSlicerCacheItemList(indexC)
-                ' Only NumberItem elements are counted, so the atom indexes them among the
-                ' numeric shared items alone.
-                Dim workNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = workNumberItems.ElementAtOrDefault(workTableItemNum)
-                Dim answerNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = answerNumberItems.ElementAtOrDefault(answerTableItemNum)
+                ' A selected blank or text item matches only the same kind of item.
+                Dim workNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(workNumberItems.ElementAtOrDefault(workTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
+                Dim answerNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(answerNumberItems.ElementAtOrDefault(answerTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
+                If workNumberItem Is Nothing OrElse answerNumberItem Is Nothing Then
+                    If workNumberItems.ElementAtOrDefault(workTableItemNum)?.LocalName <> answerNumberItems.ElementAtOrDefault(answerTableItemNum)?.LocalName Then
+                        Return False
+                    End If
+                    Continue For
+                End If
 
                 ' The unused flag of each selected item must also agree with the model.
                 If Not Me.IsSameVal_OpenXmlSimpleType(workNumberItem.Unused, answerNumberItem.Unused, Nothing) Then

@@ -79,13 +79,15 @@ Public Class Verifier5_4_3
             Return False
         End If
         Dim workNumberingFormat As UInt32Value = workCellFormat.NumberFormatId()
-        ' Only number format IDs 0, 12 and 178 pass. Any other ID, built-in or custom, fails
-        ' even when the displayed days look the same.
+        ' Number format IDs 0, 12 and 178 pass, and so does a custom format whose code is one of
+        ' ExpectedNumberFormats, whatever ID the workbook gave it. Any other format fails even
+        ' when the displayed days look the same.
         Dim numberingFormatList1 As New List(Of Integer)
         numberingFormatList1.Add(0)
         numberingFormatList1.Add(12)
         numberingFormatList1.Add(178)
-        If Not numberingFormatList1.Contains(CInt(workNumberingFormat.Value)) Then
+        If Not numberingFormatList1.Contains(CInt(workNumberingFormat.Value)) _
+            AndAlso Not ExpectedNumberFormats.Contains(WorkDocument.GetNumberingFormat(workCellFormat).FormatCode?.Value) Then
             Return False
         End If
         Return True

@@ -19,8 +19,11 @@ Public Class Verifier5_5_5
         End If
         Dim workNames = definedNames.ToList()
         Dim answerNames = Me.AnswerDocument.Document.WorkbookPart.Workbook.DefinedNames.ToList()
-        ' Every name left in the work book needs an answer name with the same name and reference;
-        ' any extra name fails.
+        ' The work book must keep as many names as the answer, and every name left in it needs an
+        ' answer name with the same name and reference; any extra or missing name fails.
+        If workNames.Count <> answerNames.Count Then
+            Return False
+        End If
         For Each workDefinedName As DefinedName In workNames
             Dim isDeleted As Boolean = False
             Dim workReference As String = GetReference(workDefinedName.InnerText)

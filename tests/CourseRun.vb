@@ -1,3 +1,5 @@
+Imports DocumentFormat.OpenXml
+Imports DocumentFormat.OpenXml.Drawing
 Imports Zalrovan.Mos.Mos2016.Core
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -23,6 +25,36 @@ Friend Module CourseRun
         If useAnswer Then task.ProjectRow.AnswerFile.CopyTo(task.ProjectRow.WorkFile.FullName, True)
         learner?.Invoke(task)
         Return TestManager.Instance.Grade()(task)
+    End Function
+
+    ''' <summary>
+    ''' Practises one task on the model answer as edit changes the work copy, and fails the test
+    ''' where grading logged an error instead of giving its result.
+    ''' </summary>
+    Friend Function PracticeEdited(taskId As String, edit As Action(Of Packaging.SpreadsheetDocument)) As Boolean
+        Dim logLength As Long = LoggedLength()
+        Dim result As Boolean = Practice(taskId, True, Sub(task)
+                                                           Using book As Packaging.SpreadsheetDocument = Packaging.SpreadsheetDocument.Open(task.ProjectRow.WorkFile.FullName, True)
+                                                               edit(book)
+                                                           End Using
+                                                       End Sub)
+        Assert.Equal(logLength, LoggedLength())
+        Return result
+    End Function
+
+    Private Function LoggedLength() As Long
+        Dim log As FileInfo = LogUtility.LogFile
+        Return If(log.Exists, log.Length, 0)
+    End Function
+
+    Friend Function Sheet(book As Packaging.SpreadsheetDocument, sheetName As String) As Packaging.WorksheetPart
+        Dim entry As Spreadsheet.Sheet = book.WorkbookPart.Workbook.Sheets.Elements(Of Spreadsheet.Sheet)().First(Function(s) s.Name.Value = sheetName)
+        Return CType(book.WorkbookPart.GetPartById(entry.Id.Value), Packaging.WorksheetPart)
+    End Function
+
+    ''' <summary>The chart of the sheet's first chart part.</summary>
+    Friend Function Chart(book As Packaging.SpreadsheetDocument, sheetName As String) As Charts.Chart
+        Return Sheet(book, sheetName).DrawingsPart.ChartParts.First().ChartSpace.GetFirstChild(Of Charts.Chart)()
     End Function
 
     ''' <summary>

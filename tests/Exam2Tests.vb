@@ -1,3 +1,4 @@
+Imports DocumentFormat.OpenXml.Spreadsheet
 Imports Zalrovan.Mos.Mos2016.Core
 
 ''' <summary>
@@ -21,6 +22,19 @@ Public Class Exam2Tests
     Public Sub ModelAnswerPassesAndStartFails(taskId As String)
         Assert.True(CourseRun.Practice(taskId, True), "model answer")
         Assert.False(CourseRun.Practice(taskId, False), "start workbook")
+    End Sub
+
+    ''' <summary>
+    ''' 2_4_2's formulas with the E criterion first and both columns absolute pass.
+    ''' </summary>
+    <Fact>
+    Public Sub FormulaInAnotherAcceptedFormPasses()
+        Assert.True(CourseRun.PracticeEdited("2_4_2",
+            Sub(book)
+                For Each cell As Cell In CourseRun.Sheet(book, "問い合わせ記録").Worksheet.Descendants(Of Cell)().Where(Function(c) c.CellReference.Value Like "F#*" AndAlso c.CellFormula IsNot Nothing)
+                    cell.CellFormula.Text = String.Format("IF(AND($E{0}=""○"",$C{0}=""故障""),""修理"","""")", cell.CellReference.Value.Substring(1))
+                Next
+            End Sub))
     End Sub
 
     <Fact>

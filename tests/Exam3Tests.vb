@@ -1,4 +1,5 @@
 Imports Zalrovan.Mos.Mos2016.Core
+Imports C = DocumentFormat.OpenXml.Drawing.Charts
 
 ''' <summary>
 ''' Exam 3 through the program's runs: each task passes on its project's model answer and fails on
@@ -43,6 +44,16 @@ Public Class Exam3Tests
         Dim learner As Action(Of TaskRow) = Sub(task) SaveTemplate(task.Id)
         Assert.True(CourseRun.Practice(taskId, True, learner), "model answer")
         Assert.False(CourseRun.Practice(taskId, False, learner), "start workbook")
+    End Sub
+
+    ''' <summary>
+    ''' 3_2_5's work without its chart, or with a bar chart without data labels, fails without an
+    ''' error.
+    ''' </summary>
+    <Fact>
+    Public Sub MissingChartPartsFailWithoutAnError()
+        Assert.False(CourseRun.PracticeEdited("3_2_5", Sub(book) CourseRun.Sheet(book, "担当者別契約件数").DrawingsPart.WorksheetDrawing.RemoveAllChildren()))
+        Assert.False(CourseRun.PracticeEdited("3_2_5", Sub(book) CourseRun.Chart(book, "担当者別契約件数").Descendants(Of C.BarChart)().Single().GetFirstChild(Of C.DataLabels)().Remove()))
     End Sub
 
     <Fact>

@@ -1,4 +1,5 @@
 Imports Zalrovan.Mos.Mos2016.Core
+Imports C = DocumentFormat.OpenXml.Drawing.Charts
 
 ''' <summary>
 ''' Exam 4 through the program's own path: each task passes on its model answer and fails on the
@@ -58,6 +59,20 @@ Public Class Exam4Tests
     Public Sub TaskPassesOnTheAnswerAndFailsOnTheStart(taskId As String)
         Assert.True(CourseRun.Practice(taskId, True, Sub(task) SetExcelState(task.Id, True)), "model answer")
         Assert.False(CourseRun.Practice(taskId, False, Sub(task) SetExcelState(task.Id, False)), "start workbook")
+    End Sub
+
+    ''' <summary>
+    ''' Charts without a graded part fail without an error.
+    ''' </summary>
+    <Fact>
+    Public Sub MissingChartPartsFailWithoutAnError()
+        ' 4_1_5: a column chart without the line part; a line series without its marker.
+        Assert.False(CourseRun.PracticeEdited("4_1_5", Sub(book) CourseRun.Chart(book, "月別集計").PlotArea.GetFirstChild(Of C.LineChart)().Remove()))
+        Assert.False(CourseRun.PracticeEdited("4_1_5", Sub(book) CourseRun.Chart(book, "月別集計").Descendants(Of C.LineChartSeries)().Single().Marker.Remove()))
+        ' 4_4_4 and 4_4_5: the chart without its bar part; 4_4_5: the bar chart without data labels.
+        Assert.False(CourseRun.PracticeEdited("4_4_4", Sub(book) CourseRun.Chart(book, "利用状況分析").PlotArea.GetFirstChild(Of C.BarChart)().Remove()))
+        Assert.False(CourseRun.PracticeEdited("4_4_5", Sub(book) CourseRun.Chart(book, "利用状況分析").PlotArea.GetFirstChild(Of C.BarChart)().Remove()))
+        Assert.False(CourseRun.PracticeEdited("4_4_5", Sub(book) CourseRun.Chart(book, "利用状況分析").Descendants(Of C.BarChart)().Single().GetFirstChild(Of C.DataLabels)().Remove()))
     End Sub
 
     <Fact>

@@ -1,3 +1,5 @@
+Imports DocumentFormat.OpenXml
+Imports DocumentFormat.OpenXml.Spreadsheet
 Imports Zalrovan.Mos.Mos2016.Core
 
 ''' <summary>
@@ -52,6 +54,36 @@ Public Class Exam5Tests
         If Outside.ContainsKey(taskId) Then learner = Sub(task) Outside(taskId).Invoke()
         Assert.True(CourseRun.Practice(taskId, True, learner), "model answer")
         Assert.False(CourseRun.Practice(taskId, False), "start workbook")
+    End Sub
+
+    ''' <summary>
+    ''' Work in another accepted form passes, and work without a graded part fails, each graded
+    ''' without an error.
+    ''' </summary>
+    <Fact>
+    Public Sub OtherFormsAndMissingPartsAreGradedWithoutAnError()
+        ' 5_2_2: no column widths set.
+        Assert.False(CourseRun.PracticeEdited("5_2_2", Sub(book) CourseRun.Sheet(book, "健康情報記録").Worksheet.GetFirstChild(Of Columns)().Remove()))
+        ' 5_2_3: the rule on A7:F16, without a format.
+        Assert.False(CourseRun.PracticeEdited("5_2_3",
+            Sub(book)
+                Dim formatting As ConditionalFormatting = CourseRun.Sheet(book, "健康情報記録").Worksheet.GetFirstChild(Of ConditionalFormatting)()
+                formatting.SequenceOfReferences = New ListValue(Of StringValue) With {.InnerText = "A7:F16"}
+                formatting.GetFirstChild(Of ConditionalFormattingRule)().FormatId = Nothing
+                formatting.Descendants(Of Formula)().Single().Text = "$B7>$B6"
+            End Sub))
+        ' 5_2_4: the sheet without its chart.
+        Assert.False(CourseRun.PracticeEdited("5_2_4", Sub(book) CourseRun.Sheet(book, "推移グラフ").DrawingsPart.WorksheetDrawing.RemoveAllChildren()))
+        ' 5_4_3: E2 in an accepted custom format that the workbook numbers 176.
+        Assert.True(CourseRun.PracticeEdited("5_4_3",
+            Sub(book)
+                Dim styles As Stylesheet = book.WorkbookPart.WorkbookStylesPart.Stylesheet
+                styles.NumberingFormats = New NumberingFormats(New NumberingFormat With {.NumberFormatId = 176UI, .FormatCode = "0_);[Red]\(0\)"}) With {.Count = 1UI}
+                Dim index As UInteger = CUInt(styles.CellFormats.ChildElements.Count)
+                styles.CellFormats.Append(New CellFormat With {.NumberFormatId = 176UI, .FontId = 0UI, .FillId = 0UI, .BorderId = 0UI, .FormatId = 0UI, .ApplyNumberFormat = True})
+                styles.CellFormats.Count = index + 1UI
+                CourseRun.Sheet(book, "試算").Worksheet.Descendants(Of Cell)().Single(Function(c) c.CellReference.Value = "E2").StyleIndex = index
+            End Sub))
     End Sub
 
     <Fact>
