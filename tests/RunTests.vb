@@ -10,8 +10,7 @@ Public Class RunTests
     ''' </summary>
     Private Shared Sub ChangeTotalCell(project As ProjectRow)
         Using document = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(project.WorkFile.FullName, True)
-            Dim sheet As Sheet = document.WorkbookPart.Workbook.Sheets.Elements(Of Sheet)().First(Function(s) s.Name.Value = "部屋一覧")
-            Dim worksheet As Worksheet = CType(document.WorkbookPart.GetPartById(sheet.Id.Value), DocumentFormat.OpenXml.Packaging.WorksheetPart).Worksheet
+            Dim worksheet As Worksheet = CourseRun.Sheet(document, "部屋一覧").Worksheet
             Dim cell As Cell = worksheet.Descendants(Of Cell)().First(Function(c) c.CellReference.Value = "E25")
             cell.DataType = CellValues.InlineString
             cell.CellValue = Nothing
