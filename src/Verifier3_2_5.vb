@@ -21,12 +21,12 @@ Public Class Verifier3_2_5
 	Private Const GraphName As String = "グラフ 1"
 
 	Protected Overrides Function VerifyInner() As Boolean
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(SheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(SheetName)
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(SheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(SheetName)
 
 		' Only the first chart on each sheet is compared; any further charts are ignored.
-		Dim workChart As Chart = WorkDocument.GetCharts(workSheetId).FirstOrDefault
-		Dim ansChart As Chart = AnswerDocument.GetCharts(answerSheetId).FirstOrDefault
+		Dim workChart As Chart = WorkDocument.GetCharts(workSheetIndex).FirstOrDefault
+		Dim ansChart As Chart = AnswerDocument.GetCharts(answerSheetIndex).FirstOrDefault
 		' A missing sheet or a sheet without a chart fails.
 		If workChart Is Nothing Then Return False
 
@@ -39,7 +39,7 @@ Public Class Verifier3_2_5
 		End If
 
 		'新しくつくったグラフの名前
-		Dim workAnchor As DocumentFormat.OpenXml.Drawing.Spreadsheet.TwoCellAnchor = WorkDocument.GetTwoCellAncor(workSheetId, False).FirstOrDefault
+		Dim workAnchor As DocumentFormat.OpenXml.Drawing.Spreadsheet.TwoCellAnchor = WorkDocument.GetTwoCellAncor(workSheetIndex, False).FirstOrDefault
 		' The name is read from the first graphic frame of the first two-cell anchor on the
 		' sheet.
 		Dim workFrame As DocumentFormat.OpenXml.Drawing.Spreadsheet.GraphicFrame = workAnchor.Elements(Of DocumentFormat.OpenXml.Drawing.Spreadsheet.GraphicFrame).FirstOrDefault
@@ -48,8 +48,8 @@ Public Class Verifier3_2_5
 		If nvPr Is Nothing Then Return False
 		If Not nvPr.NonVisualDrawingProperties.Name.Value.Equals(GraphName) Then Return False
 
-		Dim workPivot As PivotTablePart = WorkDocument.GetPivotTableParts(workSheetId).FirstOrDefault
-		Dim ansPivot As PivotTablePart = AnswerDocument.GetPivotTableParts(answerSheetId).FirstOrDefault
+		Dim workPivot As PivotTablePart = WorkDocument.GetPivotTableParts(workSheetIndex).FirstOrDefault
+		Dim ansPivot As PivotTablePart = AnswerDocument.GetPivotTableParts(answerSheetIndex).FirstOrDefault
 
 		' The first pivot table part on each sheet is compared; this runs only after every
 		' chart check has passed.

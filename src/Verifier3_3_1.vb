@@ -21,10 +21,10 @@ Public Class Verifier3_3_1
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
-		If workSheetId < 0 Then Return False
+		If workSheetIndex < 0 Then Return False
 
 		' Every row from 6 to 48 inclusive must hold one of the accepted formulas in column H.
 		For i As Integer = 6 To 48
@@ -32,7 +32,7 @@ Public Class Verifier3_3_1
 			For Each e In ExpectedPatternList
 				rowExpected.Add(String.Format(e, i))
 			Next
-			If Not IsSameFormulaA1(workSheetId, i, "H", answerSheetId, rowExpected) Then Return False
+			If Not IsSameFormulaA1(workSheetIndex, i, "H", answerSheetIndex, rowExpected) Then Return False
 		Next
 
 		Return True
@@ -43,11 +43,11 @@ Public Class Verifier3_3_1
 	''' </summary>
 	Protected Overrides Function VerifyInnerMistake() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
-		If Not IsSameString(workSheetId, answerSheetId, 49, "H", SheetIndexType.Index) Then Return False
+		If Not IsSameString(workSheetIndex, answerSheetIndex, 49, "H", SheetIndexType.Index) Then Return False
 
 		Return True
 	End Function

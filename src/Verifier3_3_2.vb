@@ -17,19 +17,19 @@ Public Class Verifier3_3_2
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
-		If workSheetId < 0 Then Return False
+		If workSheetIndex < 0 Then Return False
 
 		' Equal counts of charts, area charts and bar charts mean that the FirstOrDefault
 		' lookups below find the same kinds on both sides.
-		If WorkDocument.GetCharts(workSheetId).Count <> AnswerDocument.GetCharts(answerSheetId).Count Then Return False
-		If WorkDocument.GetAreaCharts(workSheetId).Count <> AnswerDocument.GetAreaCharts(answerSheetId).Count Then Return False
-		If WorkDocument.GetBarCharts(workSheetId).Count <> AnswerDocument.GetBarCharts(answerSheetId).Count Then Return False
+		If WorkDocument.GetCharts(workSheetIndex).Count <> AnswerDocument.GetCharts(answerSheetIndex).Count Then Return False
+		If WorkDocument.GetAreaCharts(workSheetIndex).Count <> AnswerDocument.GetAreaCharts(answerSheetIndex).Count Then Return False
+		If WorkDocument.GetBarCharts(workSheetIndex).Count <> AnswerDocument.GetBarCharts(answerSheetIndex).Count Then Return False
 
-		Dim workChart As Chart = WorkDocument.GetCharts(workSheetId).FirstOrDefault
-		Dim ansChart As Chart = AnswerDocument.GetCharts(answerSheetId).FirstOrDefault
+		Dim workChart As Chart = WorkDocument.GetCharts(workSheetIndex).FirstOrDefault
+		Dim ansChart As Chart = AnswerDocument.GetCharts(answerSheetIndex).FirstOrDefault
 
 		'グラフタイトル
 		If Not IsSameGraphTitle(workChart, ansChart) Then Return False
@@ -53,12 +53,12 @@ Public Class Verifier3_3_2
 		Next
 
 		'エリア
-		Dim workArea As AreaChart = WorkDocument.GetAreaCharts(workSheetId).FirstOrDefault
-		Dim ansArea As AreaChart = AnswerDocument.GetAreaCharts(answerSheetId).FirstOrDefault
+		Dim workArea As AreaChart = WorkDocument.GetAreaCharts(workSheetIndex).FirstOrDefault
+		Dim ansArea As AreaChart = AnswerDocument.GetAreaCharts(answerSheetIndex).FirstOrDefault
 		If Not IsSameAreaChart(workArea, ansArea) Then Return False
 
-		Dim workBar As BarChart = WorkDocument.GetBarCharts(workSheetId).FirstOrDefault
-		Dim ansBar As BarChart = AnswerDocument.GetBarCharts(answerSheetId).FirstOrDefault
+		Dim workBar As BarChart = WorkDocument.GetBarCharts(workSheetIndex).FirstOrDefault
+		Dim ansBar As BarChart = AnswerDocument.GetBarCharts(answerSheetIndex).FirstOrDefault
 		If Not IsSameBarChart(workBar, ansBar) Then Return False
 
 		'縦軸を第2軸にしていればよいことにする

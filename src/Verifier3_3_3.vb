@@ -11,15 +11,15 @@ Public Class Verifier3_3_3
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
 		' A negative index means the sheet is missing from the learner's workbook.
-		If workSheetId < 0 Then Return False
+		If workSheetIndex < 0 Then Return False
 
 		' Only the first bar chart on each sheet is compared, using the shared IsSameBarChart.
-		Dim workChart As BarChart = WorkDocument.GetBarCharts(workSheetId).FirstOrDefault
-		Dim ansChart As BarChart = AnswerDocument.GetBarCharts(answerSheetId).FirstOrDefault
+		Dim workChart As BarChart = WorkDocument.GetBarCharts(workSheetIndex).FirstOrDefault
+		Dim ansChart As BarChart = AnswerDocument.GetBarCharts(answerSheetIndex).FirstOrDefault
 		If Not IsSameBarChart(workChart, ansChart) Then Return False
 
 		Return True

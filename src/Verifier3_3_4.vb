@@ -13,14 +13,14 @@ Public Class Verifier3_3_4
 	Protected Overrides Function VerifyInner() As Boolean
 		'①カレントシートの第1ピボットテーブルを取得
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		' Index 0 selects the first pivot table definition on each sheet. Other pivot tables
 		' on the sheet are not compared.
-		Dim workPvd As PivotTableDefinition = WorkDocument.GetPivotTableDefinition(workSheetId, 0)
-		Dim answerPvd As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetId, 0)
+		Dim workPvd As PivotTableDefinition = WorkDocument.GetPivotTableDefinition(workSheetIndex, 0)
+		Dim answerPvd As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetIndex, 0)
 		If Not IsSamePivotTableDefinition(workPvd, answerPvd) Then Return False
 
 		Return True

@@ -23,12 +23,12 @@ Public Class Verifier3_3_5
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		' Only C9 is checked, against the list above and the answer sheet.
-		If Not IsSameFormulaA1(workSheetId, 9, "C", answerSheetId, ExpectedList) Then Return False
+		If Not IsSameFormulaA1(workSheetIndex, 9, "C", answerSheetIndex, ExpectedList) Then Return False
 
 
 		Return True

@@ -11,16 +11,16 @@ Public Class Verifier3_4_1
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		' IsSameCellStyle takes a numeric column, so column D is converted from its letter
 		' first.
 		Dim col As Integer = Mos2016.Core.SpreadsheetDocument.GetColumnNumberFromLetter("D")
 		' Every cell from D2 to D21 must carry the same style as the answer.
 		For i As Integer = 2 To 21
-			If Not IsSameCellStyle(workSheetId, i, col, answerSheetId) Then Return False
+			If Not IsSameCellStyle(workSheetIndex, i, col, answerSheetIndex) Then Return False
 		Next
 
 		Return True
@@ -32,24 +32,24 @@ Public Class Verifier3_4_1
 	''' </summary>
 	Protected Overrides Function VerifyInnerMistake() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		Dim col As Integer = Mos2016.Core.SpreadsheetDocument.GetColumnNumberFromLetter("D")
 
 		'書式設定がリセットされていることの確認
-		If WorkDocument.GetColumn(workSheetId, col).Style IsNot Nothing Then Return False
-		If Not IsSameString(workSheetId, answerSheetId, 1, "D", SheetIndexType.Index) Then Return False
-		If Not IsSameCellStyle(workSheetId, 1, col, answerSheetId) Then Return False
+		If WorkDocument.GetColumn(workSheetIndex, col).Style IsNot Nothing Then Return False
+		If Not IsSameString(workSheetIndex, answerSheetIndex, 1, "D", SheetIndexType.Index) Then Return False
+		If Not IsSameCellStyle(workSheetIndex, 1, col, answerSheetIndex) Then Return False
 		'書式設定がリセットされていることの確認
-		Dim wf As CellFormat = WorkDocument.GetCellFormat(workSheetId, 1, col, False)
+		Dim wf As CellFormat = WorkDocument.GetCellFormat(workSheetIndex, 1, col, False)
 		' Number format id 0, or no id at all, is the built-in General format; any other value
 		' means D1 was reformatted.
 		If wf.NumberFormatId IsNot Nothing AndAlso wf.NumberFormatId.Value <> 0 Then Return False
 
-		If Not IsSameString(workSheetId, answerSheetId, 22, "D", SheetIndexType.Index) Then Return False
-		If Not IsSameCellStyle(workSheetId, 22, col, answerSheetId) Then Return False
+		If Not IsSameString(workSheetIndex, answerSheetIndex, 22, "D", SheetIndexType.Index) Then Return False
+		If Not IsSameCellStyle(workSheetIndex, 22, col, answerSheetIndex) Then Return False
 
 		Return True
 	End Function

@@ -19,9 +19,9 @@ Public Class Verifier3_4_2
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		' Every cell from I2 to I21 must hold one of the accepted formulas.
 		For i As Integer = 2 To 21
@@ -29,7 +29,7 @@ Public Class Verifier3_4_2
 			For Each e In ExpectedPatternList
 				rowExpected.Add(String.Format(e, i))
 			Next
-			If Not IsSameFormulaA1(workSheetId, i, "I", answerSheetId, rowExpected) Then Return False
+			If Not IsSameFormulaA1(workSheetIndex, i, "I", answerSheetIndex, rowExpected) Then Return False
 		Next
 
 		Return True
@@ -41,15 +41,15 @@ Public Class Verifier3_4_2
 	''' </summary>
 	Protected Overrides Function VerifyInnerMistake() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
-		If Not IsSameString(workSheetId, answerSheetId, 1, "I", SheetIndexType.Index) Then Return False
-		If Not IsSameString(workSheetId, answerSheetId, 22, "I", SheetIndexType.Index) Then Return False
+		If Not IsSameString(workSheetIndex, answerSheetIndex, 1, "I", SheetIndexType.Index) Then Return False
+		If Not IsSameString(workSheetIndex, answerSheetIndex, 22, "I", SheetIndexType.Index) Then Return False
 
 		'22行目が変更されていないこと
-		If Not IsSameFormulaA1(workSheetId, 22, "I", answerSheetId, Nothing) Then Return False
+		If Not IsSameFormulaA1(workSheetIndex, 22, "I", answerSheetIndex, Nothing) Then Return False
 
 		Return True
 	End Function

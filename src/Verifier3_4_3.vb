@@ -12,13 +12,13 @@ Public Class Verifier3_4_3
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		' The conditional formatting on E2:H21 is compared with the answer; these are the same
 		' rows, 2 to 21, checked in the other tasks on this sheet.
-		If Not IsSameConditionalFormatting(workSheetId, "E2:H21", answerSheetId, Nothing) Then Return False
+		If Not IsSameConditionalFormatting(workSheetIndex, "E2:H21", answerSheetIndex, Nothing) Then Return False
 
 		Return True
 	End Function

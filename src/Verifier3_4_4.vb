@@ -16,16 +16,16 @@ Public Class Verifier3_4_4
 
 	Protected Overrides Function VerifyInner() As Boolean
 		'シート有無の確認をする
-		Dim workSheetId As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetId As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
-		If workSheetId < 0 Then Return False
+		Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
+		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
+		If workSheetIndex < 0 Then Return False
 
 		'VMLドローイングパーツの件数確認
-		If WorkDocument.GetVmlDrawingParts(workSheetId).Count <> AnswerDocument.GetVmlDrawingParts(answerSheetId).Count Then Return False
+		If WorkDocument.GetVmlDrawingParts(workSheetIndex).Count <> AnswerDocument.GetVmlDrawingParts(answerSheetIndex).Count Then Return False
 
 		' Only the first VML shape on each sheet is compared.
-		Dim workVml As VML.Shape = WorkDocument.GetVmlShape(workSheetId, 0)
-		Dim answerVml As VML.Shape = AnswerDocument.GetVmlShape(answerSheetId, 0)
+		Dim workVml As VML.Shape = WorkDocument.GetVmlShape(workSheetIndex, 0)
+		Dim answerVml As VML.Shape = AnswerDocument.GetVmlShape(answerSheetIndex, 0)
 
 		'クライアントデータは必ず存在
 		If Not IsSameVmlClientData(workVml.Elements(Of VMLSS.ClientData).FirstOrDefault, _
