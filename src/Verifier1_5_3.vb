@@ -4,25 +4,25 @@ Public Class Verifier1_5_3
 
   Private Const TargetSheetName As String = "担当者別売上"
 
-  Private _expectedFormulaA1List As List(Of String)
+  Private _expectedFormulaBaseList As List(Of String)
 
   ''' <summary>
   ''' Built on first use and kept for the life of the instance.
   ''' </summary>
   Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
     Get
-      If _expectedFormulaA1List Is Nothing Then
-        _expectedFormulaA1List = New List(Of String)
+      If _expectedFormulaBaseList Is Nothing Then
+        _expectedFormulaBaseList = New List(Of String)
 
         ' The four accepted forms are the same two conditions in either order, written with > or
         ' <. {0} takes the row number.
-        _expectedFormulaA1List.Add("IF(AND(F{0}>E{0},G{0}>F{0}), ""毎月売上アップ"","""")")
-        _expectedFormulaA1List.Add("IF(AND(G{0}>F{0},F{0}>E{0}), ""毎月売上アップ"","""")")
-        _expectedFormulaA1List.Add("IF(AND(E{0}<F{0},F{0}<G{0}), ""毎月売上アップ"","""")")
-        _expectedFormulaA1List.Add("IF(AND(F{0}<G{0},E{0}<F{0}), ""毎月売上アップ"","""")")
+        _expectedFormulaBaseList.Add("IF(AND(F{0}>E{0},G{0}>F{0}), ""毎月売上アップ"","""")")
+        _expectedFormulaBaseList.Add("IF(AND(G{0}>F{0},F{0}>E{0}), ""毎月売上アップ"","""")")
+        _expectedFormulaBaseList.Add("IF(AND(E{0}<F{0},F{0}<G{0}), ""毎月売上アップ"","""")")
+        _expectedFormulaBaseList.Add("IF(AND(F{0}<G{0},E{0}<F{0}), ""毎月売上アップ"","""")")
 
       End If
-      Return _expectedFormulaA1List
+      Return _expectedFormulaBaseList
     End Get
   End Property
 

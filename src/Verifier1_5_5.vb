@@ -11,21 +11,21 @@ Public Class Verifier1_5_5
 
     Const TargetSheetName As String = "横浜支店売上平均"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
 
     ''' <summary>
     ''' 設問で指定された条件を満たす函数式を取得するためのベースとなる函数式
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
-            If ( _expectedFormulaA1List Is Nothing ) Then
-                _expectedFormulaA1List = New List(Of String)
+            If ( _expectedFormulaBaseList Is Nothing ) Then
+                _expectedFormulaBaseList = New List(Of String)
                 ' The two forms differ only in the order of the criteria pairs, and both are
                 ' accepted. {0} becomes the row number, so row 5 gives B5.
-                _expectedFormulaA1List.Add( "AVERAGEIFS(担当者別売上!$H$4:$H$51,担当者別売上!$B$4:$B$51,""横浜"",担当者別売上!$C$4:$C$51,B{0})" )
-                _expectedFormulaA1List.Add( "AVERAGEIFS(担当者別売上!$H$4:$H$51,担当者別売上!$C$4:$C$51,B{0},担当者別売上!$B$4:$B$51,""横浜"")" )
+                _expectedFormulaBaseList.Add( "AVERAGEIFS(担当者別売上!$H$4:$H$51,担当者別売上!$B$4:$B$51,""横浜"",担当者別売上!$C$4:$C$51,B{0})" )
+                _expectedFormulaBaseList.Add( "AVERAGEIFS(担当者別売上!$H$4:$H$51,担当者別売上!$C$4:$C$51,B{0},担当者別売上!$B$4:$B$51,""横浜"")" )
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

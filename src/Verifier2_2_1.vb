@@ -9,21 +9,21 @@ Public Class Verifier2_2_1
 
     Const TargetSheetName As String = "個人成績"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
 
     ''' <summary>
     ''' 設問で指定された条件を満たす函数式を取得するためのベースとなる函数式
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
-            If ( _expectedFormulaA1List Is Nothing ) Then
-                _expectedFormulaA1List = New List(Of String)
+            If ( _expectedFormulaBaseList Is Nothing ) Then
+                _expectedFormulaBaseList = New List(Of String)
                 ' With E4=70, 筆記平均=60 and 筆記標準偏差=10, this gives (70-60)/10*10+50 = 60.
-                _expectedFormulaA1List.Add( "(E{0}-筆記平均)/筆記標準偏差*10+50" )
+                _expectedFormulaBaseList.Add( "(E{0}-筆記平均)/筆記標準偏差*10+50" )
                 ' Only the column of E may be absolute; forms such as $E$4 are not in the list.
-                _expectedFormulaA1List.Add( "($E{0}-筆記平均)/筆記標準偏差*10+50" )
+                _expectedFormulaBaseList.Add( "($E{0}-筆記平均)/筆記標準偏差*10+50" )
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

@@ -9,7 +9,7 @@ Public Class Verifier2_2_2
 
     Const TargetSheetName As String = "個人成績"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
 
     ''' <summary>
     ''' 設問で指定された条件を満たす函数式を取得するためのベースとなる函数式
@@ -17,16 +17,16 @@ Public Class Verifier2_2_2
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
 
-            If ( _expectedFormulaA1List Is Nothing ) Then
-                _expectedFormulaA1List = New List(Of String)
+            If ( _expectedFormulaBaseList Is Nothing ) Then
+                _expectedFormulaBaseList = New List(Of String)
                 ' The forms cover both operand orders, with or without an absolute column. For row
                 ' 7, the first form reads AND(E7>=50,G7>=50).
-                _expectedFormulaA1List.Add( "AND(E{0}>=50,G{0}>=50)" )
-                _expectedFormulaA1List.Add( "AND($E{0}>=50,$G{0}>=50)" )
-                _expectedFormulaA1List.Add( "AND(50<=E{0},50<=G{0})" )
-                _expectedFormulaA1List.Add( "AND(50<=$E{0},50<=$G{0})" )
+                _expectedFormulaBaseList.Add( "AND(E{0}>=50,G{0}>=50)" )
+                _expectedFormulaBaseList.Add( "AND($E{0}>=50,$G{0}>=50)" )
+                _expectedFormulaBaseList.Add( "AND(50<=E{0},50<=G{0})" )
+                _expectedFormulaBaseList.Add( "AND(50<=$E{0},50<=$G{0})" )
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

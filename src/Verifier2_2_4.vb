@@ -9,7 +9,7 @@ Public Class Verifier2_2_4
 
     Const TargetSheetName As String = "クラス別成績"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
     ''' <summary>
     ''' Built once per instance on first use. The four entries accept the CUBESET caption argument
     ''' either omitted or given as an empty string, and Children written as either Children or
@@ -17,14 +17,14 @@ Public Class Verifier2_2_4
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
-            If _expectedFormulaA1List Is Nothing Then
-                _expectedFormulaA1List = New List(Of String)
-                _expectedFormulaA1List.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].Children)"",,2,""[Measures].[合計/合計]""),1)")
-                _expectedFormulaA1List.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].Children)"","""",2,""[Measures].[合計/合計]""),1)")
-                _expectedFormulaA1List.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].children)"",,2,""[Measures].[合計/合計]""),1)")
-                _expectedFormulaA1List.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].children)"","""",2,""[Measures].[合計/合計]""),1)")
+            If _expectedFormulaBaseList Is Nothing Then
+                _expectedFormulaBaseList = New List(Of String)
+                _expectedFormulaBaseList.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].Children)"",,2,""[Measures].[合計/合計]""),1)")
+                _expectedFormulaBaseList.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].Children)"","""",2,""[Measures].[合計/合計]""),1)")
+                _expectedFormulaBaseList.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].children)"",,2,""[Measures].[合計/合計]""),1)")
+                _expectedFormulaBaseList.Add("CUBERANKEDMEMBER(""ThisWorkbookDataModel"",CUBESET(""ThisWorkbookDataModel"",""([範囲].[クラス].&[3組],[範囲].[氏名].children)"","""",2,""[Measures].[合計/合計]""),1)")
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

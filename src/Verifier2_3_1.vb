@@ -8,14 +8,14 @@ Public Class Verifier2_3_1
 
     Const TargetSheetName As String = "秋葉原教室"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
-            If _expectedFormulaA1List Is Nothing Then
-                _expectedFormulaA1List = New List(Of String)
-                _expectedFormulaA1List.Add("TODAY()")
+            If _expectedFormulaBaseList Is Nothing Then
+                _expectedFormulaBaseList = New List(Of String)
+                _expectedFormulaBaseList.Add("TODAY()")
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

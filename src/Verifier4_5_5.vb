@@ -5,19 +5,19 @@ Public Class Verifier4_5_5
 
     Private Const TargetSheetName As String = "銀座"
 
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
     ''' <summary>
     ''' Built once per instance on first read. {0} is the column letter and {1} the row number, and
     ''' both the relative and the absolute form are accepted.
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList() As List(Of String)
         Get
-            If (_expectedFormulaA1List Is Nothing) Then
-                _expectedFormulaA1List = New List(Of String)
-                _expectedFormulaA1List.Add("GETPIVOTDATA(""売上金額"",売上集計!{0}{1},""教室"",""銀座"")")
-                _expectedFormulaA1List.Add("GETPIVOTDATA(""売上金額"",売上集計!${0}${1},""教室"",""銀座"")")
+            If (_expectedFormulaBaseList Is Nothing) Then
+                _expectedFormulaBaseList = New List(Of String)
+                _expectedFormulaBaseList.Add("GETPIVOTDATA(""売上金額"",売上集計!{0}{1},""教室"",""銀座"")")
+                _expectedFormulaBaseList.Add("GETPIVOTDATA(""売上金額"",売上集計!${0}${1},""教室"",""銀座"")")
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

@@ -12,19 +12,19 @@ Public Class Verifier5_3_5
 
     Private Const TargetSheetName As String = "和食支出"
     'C2の置換パターン、[最寄り駅]フィールドが配置された行番号の置換パターン、各セル行番号
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
     ''' <summary>
     ''' Both argument orders of the two field pairs are accepted. {0} and {1} are the column and
     ''' row of the 集計 reference cell, and {2} is the row of the checked cell.
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList As List(Of String)
         Get
-            If _expectedFormulaA1List Is Nothing Then
-                _expectedFormulaA1List = New List(Of String)
-                _expectedFormulaA1List.Add("GETPIVOTDATA(""価格"",集計!${0}${1},""ジャンル"",""和食"",""最寄り駅"",A{2})")
-                _expectedFormulaA1List.Add("GETPIVOTDATA(""価格"",集計!${0}${1},""最寄り駅"",A{2},""ジャンル"",""和食"")")
+            If _expectedFormulaBaseList Is Nothing Then
+                _expectedFormulaBaseList = New List(Of String)
+                _expectedFormulaBaseList.Add("GETPIVOTDATA(""価格"",集計!${0}${1},""ジャンル"",""和食"",""最寄り駅"",A{2})")
+                _expectedFormulaBaseList.Add("GETPIVOTDATA(""価格"",集計!${0}${1},""最寄り駅"",A{2},""ジャンル"",""和食"")")
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 

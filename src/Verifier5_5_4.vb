@@ -13,21 +13,21 @@ Public Class Verifier5_5_4
 
     Private Const TargetSheetName As String = "合否判定"
     '{0}は各セルの行番号で置換する
-    Private _expectedFormulaA1List As List(Of String)
+    Private _expectedFormulaBaseList As List(Of String)
     ''' <summary>
     ''' Both operand orders of AND and of OR are accepted, four forms in all. Row 7, for
     ''' example, gives AND(B7&gt;=240,OR(C7="A",D7="A")).
     ''' </summary>
     Private ReadOnly Property ExpectedFormulaBaseList As List(Of String)
         Get
-            If _expectedFormulaA1List Is Nothing Then
-                _expectedFormulaA1List = New List(Of String)
-                _expectedFormulaA1List.Add("AND(B{0}>=240,OR(C{0}=""A"",D{0}=""A""))")
-                _expectedFormulaA1List.Add("AND(B{0}>=240,OR(D{0}=""A"",C{0}=""A""))")
-                _expectedFormulaA1List.Add("AND(OR(C{0}=""A"",D{0}=""A""),B{0}>=240)")
-                _expectedFormulaA1List.Add("AND(OR(D{0}=""A"",C{0}=""A""),B{0}>=240)")
+            If _expectedFormulaBaseList Is Nothing Then
+                _expectedFormulaBaseList = New List(Of String)
+                _expectedFormulaBaseList.Add("AND(B{0}>=240,OR(C{0}=""A"",D{0}=""A""))")
+                _expectedFormulaBaseList.Add("AND(B{0}>=240,OR(D{0}=""A"",C{0}=""A""))")
+                _expectedFormulaBaseList.Add("AND(OR(C{0}=""A"",D{0}=""A""),B{0}>=240)")
+                _expectedFormulaBaseList.Add("AND(OR(D{0}=""A"",C{0}=""A""),B{0}>=240)")
             End If
-            Return _expectedFormulaA1List
+            Return _expectedFormulaBaseList
         End Get
     End Property
 
