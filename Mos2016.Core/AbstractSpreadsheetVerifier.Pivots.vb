@@ -412,8 +412,8 @@ Partial Public MustInherit Class AbstractSpreadsheetVerifier
             For Each sheetPart As WorksheetPart In workbookPart.WorksheetParts
                 Dim table As S.Table = sheetPart.TableDefinitionParts.Select(Function(part) part.Table).FirstOrDefault(Function(candidate) candidate.Name?.Value = source.Name.Value OrElse candidate.DisplayName?.Value = source.Name.Value)
                 If table Is Nothing Then Continue For
-                Dim sheetId As String = workbookPart.GetIdOfPart(sheetPart)
-                Dim sheet As S.Sheet = workbookPart.Workbook.Sheets.Elements(Of S.Sheet)().FirstOrDefault(Function(candidate) candidate.Id?.Value = sheetId)
+                Dim relationshipId As String = workbookPart.GetIdOfPart(sheetPart)
+                Dim sheet As S.Sheet = workbookPart.Workbook.Sheets.Elements(Of S.Sheet)().FirstOrDefault(Function(candidate) candidate.Id?.Value = relationshipId)
                 Return GetRangeText(sheet?.Name?.Value, table.Reference?.Value)
             Next
         End If

@@ -11,8 +11,8 @@ Public Class Verifier1_1_4
     Friend Const FileName As String = "部屋別集計.crtx"
     Private Const TargetSheetName As String = "集計（部屋別）"
     Protected Overrides Function VerifyInner() As Boolean
-        Dim diChartset As DirectoryInfo = SettingsWorker1_1_4.GetRoamingChartsTemplatesPath()
-        Dim fiChartTemplate As New FileInfo(Path.Combine(diChartset.FullName, FileName))
+        Dim diChartTemplates As DirectoryInfo = SettingsWorker1_1_4.GetRoamingChartsTemplatesPath()
+        Dim fiChartTemplate As New FileInfo(Path.Combine(diChartTemplates.FullName, FileName))
         ' Checked before the workbook is read, so a missing template fails whatever the sheet
         ' holds.
         If Not fiChartTemplate.Exists Then Return False

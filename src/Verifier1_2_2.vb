@@ -20,10 +20,10 @@ Public Class Verifier1_2_2
         If Mode = TestMode.WORK Then
             If Not WorkOfficeManager.LastStatus.WorkBookMacroNames.Contains(TargetMacroName) Then Return False
         Else
-            Dim test As RealTestContent = CType(TestManager.Instance.CurrentTestContent, RealTestContent)
+            Dim realTest As RealTestContent = CType(TestManager.Instance.CurrentTestContent, RealTestContent)
             ' CType throws InvalidCastException unless the current test content is a
             ' RealTestContent and the stored status is an Excel15Status.
-            Dim lastStatus As Excel16Manager.Excel15Status = CType(test.LastStatuses(TaskRow.ProjectRow), Excel16Manager.Excel15Status)
+            Dim lastStatus As Excel16Manager.Excel15Status = CType(realTest.LastStatuses(TaskRow.ProjectRow), Excel16Manager.Excel15Status)
             If Not lastStatus.WorkBookMacroNames.Contains(TargetMacroName) Then Return False
         End If
 

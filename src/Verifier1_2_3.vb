@@ -21,14 +21,14 @@ Public Class Verifier1_2_3
         Dim answerGraphSheet As Sheet = AnswerDocument.GetGraphSheet
         ' The chart is looked up on the separate graph sheet by name; if the work document
         ' lacks that sheet, the check fails.
-        Dim intWorkSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetGraphSheetName)
-        Dim intAnswerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetGraphSheetName)
+        Dim workGraphSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetGraphSheetName)
+        Dim answerGraphSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetGraphSheetName)
 
-        If intWorkSheetIndex < 0 Then Return False
+        If workGraphSheetIndex < 0 Then Return False
 
         ' Only the first bar chart on each graph sheet is compared.
-        If Not IsSameBarChart(WorkDocument.GetBarCharts(intWorkSheetIndex).FirstOrDefault,
-                                 AnswerDocument.GetBarCharts(intAnswerSheetIndex).FirstOrDefault) Then Return False
+        If Not IsSameBarChart(WorkDocument.GetBarCharts(workGraphSheetIndex).FirstOrDefault,
+                                 AnswerDocument.GetBarCharts(answerGraphSheetIndex).FirstOrDefault) Then Return False
 
         Return True
     End Function

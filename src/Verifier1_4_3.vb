@@ -18,20 +18,20 @@ Public Class Verifier1_4_3
 
         ' Index 0 selects the first pivot table on each sheet. The matching cache is taken
         ' with the same index.
-        Dim workPivotTableDefinitionPart As PivotTableDefinition = WorkDocument.GetPivotTableDefinition(workSheetIndex, 0)
-        Dim answerPivotTableDefinitionPart As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetIndex, 0)
+        Dim workPivotTableDefinition As PivotTableDefinition = WorkDocument.GetPivotTableDefinition(workSheetIndex, 0)
+        Dim answerPivotTableDefinition As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetIndex, 0)
 
         ' The pivot table names must be equal.
-        If Not IsSameVal_OpenXmlSimpleType(workPivotTableDefinitionPart.Name, answerPivotTableDefinitionPart.Name, Nothing) Then Return False
+        If Not IsSameVal_OpenXmlSimpleType(workPivotTableDefinition.Name, answerPivotTableDefinition.Name, Nothing) Then Return False
 
-        Dim workPivotCacheDefinitionPart As PivotCacheDefinition = WorkDocument.GetPivotCacheDefinition(workSheetIndex, 0)
-        Dim answerPivotCacheDefinitionPart As PivotCacheDefinition = AnswerDocument.GetPivotCacheDefinition(answerSheetIndex, 0)
+        Dim workPivotCacheDefinition As PivotCacheDefinition = WorkDocument.GetPivotCacheDefinition(workSheetIndex, 0)
+        Dim answerPivotCacheDefinition As PivotCacheDefinition = AnswerDocument.GetPivotCacheDefinition(answerSheetIndex, 0)
 
         ' The cache field is found by exact, case-sensitive name in each cache and then
         ' compared field against field.
-        Dim workCacheField As CacheField = workPivotCacheDefinitionPart.CacheFields.Elements(Of CacheField) _
+        Dim workCacheField As CacheField = workPivotCacheDefinition.CacheFields.Elements(Of CacheField) _
                                                                     .FirstOrDefault(Function(cf) cf.Name.Value.Equals(CacheFieldName))
-        Dim answerCacheField As CacheField = answerPivotCacheDefinitionPart.CacheFields.Elements(Of CacheField) _
+        Dim answerCacheField As CacheField = answerPivotCacheDefinition.CacheFields.Elements(Of CacheField) _
                                                                        .FirstOrDefault(Function(cf) cf.Name.Value.Equals(CacheFieldName))
 
         If Not IsSameCacheField(workCacheField, answerCacheField) Then Return False

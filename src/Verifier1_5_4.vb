@@ -42,15 +42,15 @@ Public Class Verifier1_5_4
         Dim tscitmsAns As TabularSlicerCacheItems = slicerCacheAns.SlicerCacheData.TabularSlicerCache.TabularSlicerCacheItems
         ' Only items with an explicit selected flag set to true are kept, as their atom values,
         ' which are positions into the shared items of the pivot cache field looked up below.
-        Dim listOriginal As List( Of Integer ) = tscitms.Elements(Of TabularSlicerCacheItem)().Where(Function(item) item.IsSelected IsNot Nothing _
+        Dim selectedAtoms As List( Of Integer ) = tscitms.Elements(Of TabularSlicerCacheItem)().Where(Function(item) item.IsSelected IsNot Nothing _
                                                                          AndAlso item.IsSelected.Value).ToList() _
                                                                                                 .ConvertAll(Of Integer)(Function(i) CInt(i.Atom.Value))
-        Dim listOriginalAns As List( Of Integer ) = tscitmsAns.Elements(Of TabularSlicerCacheItem)().Where(Function(item) item.IsSelected IsNot Nothing _
+        Dim selectedAtomsAns As List( Of Integer ) = tscitmsAns.Elements(Of TabularSlicerCacheItem)().Where(Function(item) item.IsSelected IsNot Nothing _
                                                                          AndAlso item.IsSelected.Value).ToList() _
                                                                                                 .ConvertAll(Of Integer)(Function(i) CInt(i.Atom.Value))
         ' Only the counts must match here. The loop compares the items by value, so differing atom
         ' positions still pass if they point to the same items.
-        If listOriginal.Count <> listOriginalAns.Count Then Return False
+        If selectedAtoms.Count <> selectedAtomsAns.Count Then Return False
 
         ' Only the first pivot cache definition of each sheet is consulted.
         Dim pcd As Spreadsheet.PivotCacheDefinition = WorkDocument.GetPivotCacheDefinition(sheetIndex, 0)
@@ -65,9 +65,9 @@ Public Class Verifier1_5_4
 
         ' Items are paired by selection order. For example, the second selected atom in each
         ' workbook is looked up, and both shared items must agree in text and unused flag.
-        For index = 0 To listOriginal.Count - 1
-            Dim indexFrom = listOriginal(index)
-            Dim indexFromAns = listOriginalAns(index)
+        For index = 0 To selectedAtoms.Count - 1
+            Dim indexFrom = selectedAtoms(index)
+            Dim indexFromAns = selectedAtomsAns(index)
             Dim stringitem As StringItem = TryCast(sharedItems(indexFrom), StringItem)
             Dim stringitemAns As StringItem = TryCast(sharedItemsAns(indexFromAns), StringItem)
             ' A selected blank or other non-text item matches only the same kind of item.

@@ -10,15 +10,13 @@ Public Class Verifier2_2_3
     Inherits AbstractSpreadsheetVerifier
 
     Const TargetSheetName As String = "クラス別平均"
-    Const GraphTitle As String = "クラス別平均"
 
     ''' <inheritdoc />
     Protected Overrides Function VerifyInner() As Boolean
 
         ' ターゲットシートの存在を確認
-        Dim sheetIndex As Integer = WorkDocument.GetSheetIndex( GraphTitle )
-        ' The sheet is looked up by GraphTitle, which holds the same text as TargetSheetName.
-        Dim sheetIndexAns As Integer = AnswerDocument.GetSheetIndex( GraphTitle )
+        Dim sheetIndex As Integer = WorkDocument.GetSheetIndex( TargetSheetName )
+        Dim sheetIndexAns As Integer = AnswerDocument.GetSheetIndex( TargetSheetName )
         If sheetIndex < 0 Then Return False
 
         ' グラフデータの存在を確認

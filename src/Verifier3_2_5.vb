@@ -88,21 +88,21 @@ Public Class Verifier3_2_5
 		End If
 
 		For i As Integer = 0 To work.Elements(Of BarChartSeries).Count - 1
-			Dim workChart As BarChartSeries = work.Elements(Of BarChartSeries).ElementAt(i)
-			Dim ansChart As BarChartSeries = answer.Elements(Of BarChartSeries).ElementAt(i)
+			Dim workSeries As BarChartSeries = work.Elements(Of BarChartSeries).ElementAt(i)
+			Dim ansSeries As BarChartSeries = answer.Elements(Of BarChartSeries).ElementAt(i)
 
 			' The marker symbol is checked only when the answer series has a marker; otherwise
 			' any marker is accepted.
-			Dim workMarker As Marker = workChart.GetFirstChild(Of Marker)
-			Dim ansMarker As Marker = ansChart.GetFirstChild(Of Marker)
+			Dim workMarker As Marker = workSeries.GetFirstChild(Of Marker)
+			Dim ansMarker As Marker = ansSeries.GetFirstChild(Of Marker)
 			If ansMarker IsNot Nothing AndAlso Not IsSameVal_OpenXmlLeafElement(Of Symbol)(workMarker.Symbol, ansMarker.Symbol) Then Return False
 
-			If Not IsSameStringReference(workChart.SeriesText.StringReference, ansChart.SeriesText.StringReference) Then Return False
+			If Not IsSameStringReference(workSeries.SeriesText.StringReference, ansSeries.SeriesText.StringReference) Then Return False
 
 			' Categories are taken as string references and values as number references, each
 			' compared by range text and cached points.
-			If Not IsSameStringReference(workChart.GetFirstChild(Of CategoryAxisData).StringReference, ansChart.GetFirstChild(Of CategoryAxisData).StringReference) Then Return False
-			If Not IsSameNumberReference(workChart.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference, ansChart.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference) Then Return False
+			If Not IsSameStringReference(workSeries.GetFirstChild(Of CategoryAxisData).StringReference, ansSeries.GetFirstChild(Of CategoryAxisData).StringReference) Then Return False
+			If Not IsSameNumberReference(workSeries.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference, ansSeries.GetFirstChild(Of DocumentFormat.OpenXml.Drawing.Charts.Values).NumberReference) Then Return False
 		Next
 
 		Return True

@@ -32,20 +32,20 @@ Public Class Verifier3_5_5
 
         If IsExistEither(cws_w, cws_a) Then Return False
 
-        Dim cws_cws_w = cws_w.Descendants(Of CellWatch)()
-        Dim cws_cws_a = cws_a.Descendants(Of CellWatch)()
+        Dim cellWatchList_w = cws_w.Descendants(Of CellWatch)()
+        Dim cellWatchList_a = cws_a.Descendants(Of CellWatch)()
 
         ' Counts must match before the loop, so indexing the answer list by the work index stays
         ' in range.
-        If cws_cws_w.Count <> cws_cws_a.Count Then Return False
+        If cellWatchList_w.Count <> cellWatchList_a.Count Then Return False
 
-        For iCell = 0 To cws_cws_w.Count - 1
+        For iCell = 0 To cellWatchList_w.Count - 1
 
             ' Watches are paired by position, so the same cells added in a different order fail.
             ' Indexing an IEnumerable calls ElementAtOrDefault, which walks the sequence each
             ' time.
-            Dim cellWatch_w As CellWatch = cws_cws_w(iCell)
-            Dim cellWatch_a As CellWatch = cws_cws_a(iCell)
+            Dim cellWatch_w As CellWatch = cellWatchList_w(iCell)
+            Dim cellWatch_a As CellWatch = cellWatchList_a(iCell)
 
             ' Only the watched cell reference, such as B5, is compared.
             If Not IsSameVal_OpenXmlSimpleType(cellWatch_w.CellReference, cellWatch_a.CellReference, Nothing) Then Return False

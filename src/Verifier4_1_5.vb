@@ -65,12 +65,12 @@ Public Class Verifier4_1_5
 
         ' マーカー
 
-        Dim workAnswer As Marker = workBarChartSeries.GetFirstChild(Of Marker)
-        Dim answerAnswer As Marker = answerBarChartSeries.GetFirstChild(Of Marker)
+        Dim workMarker As Marker = workBarChartSeries.GetFirstChild(Of Marker)
+        Dim answerMarker As Marker = answerBarChartSeries.GetFirstChild(Of Marker)
         ' The marker symbol is compared only when the answer series has a marker; otherwise any
         ' candidate marker is ignored.
-        If answerAnswer IsNot Nothing Then
-          If Not IsSameVal_OpenXmlLeafElement(workAnswer.Symbol, answerAnswer.Symbol) Then
+        If answerMarker IsNot Nothing Then
+          If Not IsSameVal_OpenXmlLeafElement(workMarker.Symbol, answerMarker.Symbol) Then
             Return False
           End If
         End If
@@ -121,10 +121,10 @@ Public Class Verifier4_1_5
 
         ' マーカー
 
-        Dim workAnswer As Marker = workLineChartSeries.GetFirstChild(Of Marker)
-        Dim answerAnswer As Marker = answerLineChartSeries.GetFirstChild(Of Marker)
-        If answerAnswer IsNot Nothing Then
-          If Not IsSameVal_OpenXmlLeafElement(workAnswer?.Symbol, answerAnswer.Symbol) Then
+        Dim workMarker As Marker = workLineChartSeries.GetFirstChild(Of Marker)
+        Dim answerMarker As Marker = answerLineChartSeries.GetFirstChild(Of Marker)
+        If answerMarker IsNot Nothing Then
+          If Not IsSameVal_OpenXmlLeafElement(workMarker?.Symbol, answerMarker.Symbol) Then
             Return False
           End If
         End If
@@ -268,23 +268,23 @@ Public Class Verifier4_1_5
                 ' Only the first run of each title text is compared, so text in later runs is
                 ' not checked.
                 Dim workRun As Run = workChartTexts(j).Descendants(Of Run).FirstOrDefault()
-                Dim readRun As Run = answerChartTexts(j).Descendants(Of Run).FirstOrDefault()
+                Dim answerRun As Run = answerChartTexts(j).Descendants(Of Run).FirstOrDefault()
 
                 ' 存在確認
 
-                If IsExistEither(workRun, readRun) Then
+                If IsExistEither(workRun, answerRun) Then
                   Return False
                 End If
 
                 ' 文字
 
-                If IsExistEither(workRun.Text, readRun.Text) Then
+                If IsExistEither(workRun.Text, answerRun.Text) Then
                   Return False
                 End If
                 If workRun.Text IsNot Nothing Then
                   ' Title text must match exactly, including spacing and full-width versus
                   ' half-width characters.
-                  If Not workRun.Text.InnerText.Equals(readRun.Text.InnerText) Then
+                  If Not workRun.Text.InnerText.Equals(answerRun.Text.InnerText) Then
                     Return False
                   End If
                 End If

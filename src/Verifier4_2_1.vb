@@ -40,7 +40,7 @@ Public Class Verifier4_2_1
   Protected Overrides Function VerifyInner() As Boolean
 
     ' ブック内のマクロの結果から判定
-    Dim templateStatus As Excel16Manager.Excel15Status
+    Dim lastStatus As Excel16Manager.Excel15Status
     If Me.Mode = TestMode.Example Then
       ' In example mode the macro names come from the live workbook's last status. Otherwise
       ' they come from the status recorded for this task's project in the current real test.
@@ -49,8 +49,8 @@ Public Class Verifier4_2_1
       End If
     Else
       Dim testContent = CType(TestManager.Instance.CurrentTestContent, RealTestContent)
-      templateStatus = CType(testContent.LastStatuses(Me.TaskRow.ProjectRow), Excel16Manager.Excel15Status)
-      If Not templateStatus.WorkBookMacroNames.Contains(TargetMacroName) Then
+      lastStatus = CType(testContent.LastStatuses(Me.TaskRow.ProjectRow), Excel16Manager.Excel15Status)
+      If Not lastStatus.WorkBookMacroNames.Contains(TargetMacroName) Then
         Return False
       End If
     End If

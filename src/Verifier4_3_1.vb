@@ -28,17 +28,17 @@ Public Class Verifier4_3_1
       ' Each cell from B6 to B42 must copy A on the same row when A is not blank, and otherwise
       ' the value above it. For row 6 the first form is IF(NOT(A6=""),A6,B5).
       For index = 6 To 42
-        Dim expectedFormulaBaseLists As New List(Of String)
+        Dim expectedFormulaList As New List(Of String)
 
-        expectedFormulaBaseLists.Add(String.Format("IF(NOT(A{0}=""""),A{0},B{1})", index, index - 1)) ' 表記ゆれ対策
-        expectedFormulaBaseLists.Add(String.Format("IF(ISBLANK(A{0}),B{1},A{0})", index, index - 1))
+        expectedFormulaList.Add(String.Format("IF(NOT(A{0}=""""),A{0},B{1})", index, index - 1)) ' 表記ゆれ対策
+        expectedFormulaList.Add(String.Format("IF(ISBLANK(A{0}),B{1},A{0})", index, index - 1))
 
         ' OFFSET(Bn,-1,0) refers to the cell above, so these forms state the same rule as the
         ' B{n-1} forms.
-        expectedFormulaBaseLists.Add(String.Format("IF(A{0}="""",OFFSET(B{0},-1,0),A{0})", index))
-        expectedFormulaBaseLists.Add(String.Format("IF(A{0}<>"""",A{0},OFFSET(B{0},-1,0))", index))
+        expectedFormulaList.Add(String.Format("IF(A{0}="""",OFFSET(B{0},-1,0),A{0})", index))
+        expectedFormulaList.Add(String.Format("IF(A{0}<>"""",A{0},OFFSET(B{0},-1,0))", index))
 
-        If Not IsSameFormulaA1(workSheetIndex, index, "B", answerSheetIndex, expectedFormulaBaseLists) Then
+        If Not IsSameFormulaA1(workSheetIndex, index, "B", answerSheetIndex, expectedFormulaList) Then
           Return False
         End If
       Next

@@ -14,12 +14,12 @@ Public Class Verifier4_5_1
         Dim workSheetIndex As Integer = Me.WorkDocument.GetSheetIndex(TargetSheetName)
         Dim answerSheetIndex As Integer = Me.AnswerDocument.GetSheetIndex(TargetSheetName)
 
-        Dim workTable As DocumentFormat.OpenXml.Spreadsheet.Table = Me.AnswerDocument.GetTable(answerSheetIndex, TargetTableName)
-        Dim answerTable As DocumentFormat.OpenXml.Spreadsheet.Table = Me.WorkDocument.GetTable(workSheetIndex, TargetTableName)
+        Dim answerTable As DocumentFormat.OpenXml.Spreadsheet.Table = Me.AnswerDocument.GetTable(answerSheetIndex, TargetTableName)
+        Dim workTable As DocumentFormat.OpenXml.Spreadsheet.Table = Me.WorkDocument.GetTable(workSheetIndex, TargetTableName)
 
         ' The check rests entirely on IsSameTableReference. No other table property is compared
         ' here.
-        If (Not Me.IsSameTableReference(answerTable, workTable)) Then
+        If (Not Me.IsSameTableReference(workTable, answerTable)) Then
 
             Return False
 

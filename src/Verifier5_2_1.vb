@@ -31,12 +31,12 @@ Public Class Verifier5_2_1
 			' ClosedXML numbers worksheets from 1, hence the +1. Spaces are removed and the text
 			' is upper-cased before the Contains checks.
 			Dim formula As String = (WorkOfficeDocument.Worksheet(sheetIndex + 1).Cell(4, SpreadsheetDocument.GetColumnNumberFromLetter("E"))).FormulaA1.Replace(Space(1), String.Empty).ToUpper()
-			Dim invalidFormula1 As String = "VLOOKUP(B4,血圧平均値!A5:C10,IF(A4=""男"",2,3),"
-			Dim invalidFormula2 As String = "VLOOKUP(B4,血圧平均値!A5:C10,IF(A4=""女"",3,2),"
+			Dim acceptedPrefix1 As String = "VLOOKUP(B4,血圧平均値!A5:C10,IF(A4=""男"",2,3),"
+			Dim acceptedPrefix2 As String = "VLOOKUP(B4,血圧平均値!A5:C10,IF(A4=""女"",3,2),"
 
 			' A formula outside the list is still accepted only if it contains one of these
 			' prefixes followed by some other fourth argument.
-			If Not formula.Contains(invalidFormula1) AndAlso Not formula.Contains(invalidFormula2) Then Return False
+			If Not formula.Contains(acceptedPrefix1) AndAlso Not formula.Contains(acceptedPrefix2) Then Return False
 			' That fourth argument must also give the same cached result as the model answer.
 			If Not IsSameValueCached(sheetIndex, answerSheetIndex, 4, SpreadsheetDocument.GetColumnNumberFromLetter("E"), SheetIndexType.Answer) Then Return False
 

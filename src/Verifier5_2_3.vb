@@ -12,7 +12,7 @@ Public Class Verifier5_2_3
 	''' <summary>
 	''' Accepted wordings of the rule formula when the learner's range starts at row 7.
 	''' </summary>
-	Private ReadOnly Property ExpectedDateFormats As List(Of String)
+	Private ReadOnly Property ExpectedFomulaList As List(Of String)
 		Get
 			If _ExpectedFomulaList Is Nothing Then
 				_ExpectedFomulaList = New List(Of String)
@@ -27,7 +27,7 @@ Public Class Verifier5_2_3
 	''' <summary>
 	''' Accepted wordings when the range starts at row 8.
 	''' </summary>
-	Private ReadOnly Property ExpectedDateFormats2 As List(Of String)
+	Private ReadOnly Property ExpectedFomulaList2 As List(Of String)
 		Get
 			If _ExpectedFomulaList2 Is Nothing Then
 				_ExpectedFomulaList2 = New List(Of String)
@@ -45,7 +45,7 @@ Public Class Verifier5_2_3
 
 		' First tries the rule on A8:F16. Only if that fails is a learner rule on A7:F16 compared
 		' with the answer's A8:F16 rule.
-		If Not IsSameConditionalFormatting(sheetIndex, "A8:F16", answerSheetIndex, ExpectedDateFormats2) Then
+		If Not IsSameConditionalFormatting(sheetIndex, "A8:F16", answerSheetIndex, ExpectedFomulaList2) Then
 
 			Dim work As ConditionalFormatting = WorkDocument.GetConditionalFormatting(sheetIndex, "A7:F16")
 			Dim answer As ConditionalFormatting = AnswerDocument.GetConditionalFormatting(answerSheetIndex, "A8:F16")
@@ -73,7 +73,7 @@ Public Class Verifier5_2_3
 			Dim aFirstChildFormula As Formula = answerRule.GetFirstChild(Of Formula)()
 
 			' 式の書き方が異なる形式は、別に設定されているフォーマットExpectedFomulaListに指定する
-			If Not wFirstChildFormula.Text.Equals(aFirstChildFormula.Text) Then If Not ExpectedDateFormats.Contains(wFirstChildFormula.Text) Then Return False
+			If Not wFirstChildFormula.Text.Equals(aFirstChildFormula.Text) Then If Not ExpectedFomulaList.Contains(wFirstChildFormula.Text) Then Return False
 
 			' The font and fill are compared only when the answer rule points to a differential
 			' format.

@@ -74,8 +74,8 @@ Public Class Verifier5_3_4
 
             Dim workCacheField As DocumentFormat.OpenXml.Spreadsheet.CacheField = workPivotCacheDefinition.CacheFields.Elements(Of DocumentFormat.OpenXml.Spreadsheet.CacheField).FirstOrDefault(Function(c As DocumentFormat.OpenXml.Spreadsheet.CacheField) c.Name.Value.Equals(CStr(workSlicerCache.SourceName)))
             Dim answerCacheField As DocumentFormat.OpenXml.Spreadsheet.CacheField = answerPivotCacheDefinition.CacheFields.Elements(Of DocumentFormat.OpenXml.Spreadsheet.CacheField).FirstOrDefault(Function(c As DocumentFormat.OpenXml.Spreadsheet.CacheField) c.Name.Value.Equals(CStr(answerSlicerCache.SourceName)))
-            Dim workNumberItems As IEnumerable(Of OpenXmlElement) = workCacheField.SharedItems.ChildElements
-            Dim answerNumberItems As IEnumerable(Of OpenXmlElement) = answerCacheField.SharedItems.ChildElements
+            Dim workSharedItems As IEnumerable(Of OpenXmlElement) = workCacheField.SharedItems.ChildElements
+            Dim answerSharedItems As IEnumerable(Of OpenXmlElement) = answerCacheField.SharedItems.ChildElements
             ' Values are compared, not atoms. Atoms 3 and 4 in one file and 0 and 1 in the
             ' other still pass if the shared items behind them hold the same values in the
             ' same order.
@@ -83,10 +83,10 @@ Public Class Verifier5_3_4
                 Dim workTableItemNum As Integer = workTabularSlicerCacheItemList(indexC)
                 Dim answerTableItemNum As Integer = answerTabularSlicerCacheItemList(indexC)
                 ' A selected blank or text item matches only the same kind of item.
-                Dim workNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(workNumberItems.ElementAtOrDefault(workTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
-                Dim answerNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(answerNumberItems.ElementAtOrDefault(answerTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
+                Dim workNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(workSharedItems.ElementAtOrDefault(workTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
+                Dim answerNumberItem As DocumentFormat.OpenXml.Spreadsheet.NumberItem = TryCast(answerSharedItems.ElementAtOrDefault(answerTableItemNum), DocumentFormat.OpenXml.Spreadsheet.NumberItem)
                 If workNumberItem Is Nothing OrElse answerNumberItem Is Nothing Then
-                    If workNumberItems.ElementAtOrDefault(workTableItemNum)?.LocalName <> answerNumberItems.ElementAtOrDefault(answerTableItemNum)?.LocalName Then
+                    If workSharedItems.ElementAtOrDefault(workTableItemNum)?.LocalName <> answerSharedItems.ElementAtOrDefault(answerTableItemNum)?.LocalName Then
                         Return False
                     End If
                     Continue For

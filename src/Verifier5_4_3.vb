@@ -72,21 +72,21 @@ Public Class Verifier5_4_3
         'セルのスタイルや表示形式なども同一であることを確認する
         Dim workCellFormat As CellFormat = WorkDocument.GetCellFormat(workSheetIndex, rowNumber, columnNumberE, False)
         Dim answerCellFormat As CellFormat = AnswerDocument.GetCellFormat(answerSheetIndex, rowNumber, columnNumberE, False)
-        Dim workCellStyle As String = WorkDocument.GetCellStyleName(workSheetIndex, rowNumber, columnNumberE)
-        Dim answerCellStyle As String = AnswerDocument.GetCellStyleName(answerSheetIndex, rowNumber, columnNumberE)
+        Dim workCellStyleName As String = WorkDocument.GetCellStyleName(workSheetIndex, rowNumber, columnNumberE)
+        Dim answerCellStyleName As String = AnswerDocument.GetCellStyleName(answerSheetIndex, rowNumber, columnNumberE)
         ' The cell style name must equal the model's.
-        If Not workCellStyle.Equals(answerCellStyle) Then
+        If Not workCellStyleName.Equals(answerCellStyleName) Then
             Return False
         End If
-        Dim workNumberingFormat As UInt32Value = workCellFormat.NumberFormatId()
+        Dim workNumberFormatId As UInt32Value = workCellFormat.NumberFormatId()
         ' Number format IDs 0, 12 and 178 pass, and so does a custom format whose code is one of
         ' ExpectedNumberFormats, whatever ID the workbook gave it. Any other format fails even
         ' when the displayed days look the same.
-        Dim numberingFormatList1 As New List(Of Integer)
-        numberingFormatList1.Add(0)
-        numberingFormatList1.Add(12)
-        numberingFormatList1.Add(178)
-        If Not numberingFormatList1.Contains(CInt(workNumberingFormat.Value)) _
+        Dim acceptedNumberFormatIds As New List(Of Integer)
+        acceptedNumberFormatIds.Add(0)
+        acceptedNumberFormatIds.Add(12)
+        acceptedNumberFormatIds.Add(178)
+        If Not acceptedNumberFormatIds.Contains(CInt(workNumberFormatId.Value)) _
             AndAlso Not ExpectedNumberFormats.Contains(WorkDocument.GetNumberingFormat(workCellFormat).FormatCode?.Value) Then
             Return False
         End If
