@@ -15,10 +15,6 @@ Partial Public Class SpreadsheetDocument
     ''' <summary>The namespace of the c14:style element that Excel 2010 and later write in mc:AlternateContent.</summary>
     Private Const C14Namespace As String = "http://schemas.microsoft.com/office/drawing/2007/8/2/chart"
 
-    ''' <summary>The first chart sheet of the workbook, or Nothing.</summary>
-    Public Function GetGraphSheet() As S.Sheet
-        Return GetSheets().FirstOrDefault(Function(sheet) TypeOf Document.WorkbookPart.GetPartById(sheet.Id.Value) Is ChartsheetPart)
-    End Function
     ''' <summary>The chart element of each chart in the sheet's drawing, in the drawing's order.</summary>
     Public Function GetCharts(sheetIndex As Integer) As IEnumerable(Of C.Chart)
         Return GetChartParts(sheetIndex).Select(Function(part) part.ChartSpace.GetFirstChild(Of C.Chart)()).Where(Function(chart) chart IsNot Nothing)

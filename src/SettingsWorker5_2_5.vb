@@ -30,8 +30,7 @@ Public Class SettingsWorker5_2_5
             If (fiBackup.Exists) Then fiBackup.Delete()
             If (fi.Exists) Then fi.CopyTo(fiBackup.FullName)
         Catch ex As IOException
-            Dim theme = ex
-            LogUtility.WriteException(theme, TraceEventType.[Error], "themefile backup")
+            LogUtility.WriteException(ex, TraceEventType.[Error], "themefile backup")
         End Try
     End Sub
 
@@ -61,14 +60,12 @@ Public Class SettingsWorker5_2_5
     End Sub
 
     Friend Shared Function GetThemeFileInfo() As FileInfo
-        Dim fi As New FileInfo(Path.Combine(GetRoamingThemePath.FullName, ThemeFileName))
-        Return fi
+        Return New FileInfo(Path.Combine(GetRoamingThemePath.FullName, ThemeFileName))
     End Function
 
     Private Shared Function GetRoamingThemePath() As DirectoryInfo
         Dim di As New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData))
-        Dim diCharts As New DirectoryInfo(Path.Combine(di.FullName, "Microsoft\Templates\Document Themes"))
-        Return diCharts
+        Return New DirectoryInfo(Path.Combine(di.FullName, "Microsoft\Templates\Document Themes"))
     End Function
 
 End Class

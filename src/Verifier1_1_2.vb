@@ -54,7 +54,6 @@ Public Class Verifier1_1_2
         ' thick top and bottom border flags.
         If Not IsSameString(iWorkSheetIndex, iAnswerSheetIndex, 25, "E", SheetIndexType.OPEN_XML) Then Return False
 
-        Dim iRoomTimeColumNo As Integer = SpreadsheetDocument.GetColumnNumberFromLetter("E")
         For iRow = 4 To 24 Step 1
             Dim oWorkRow As Row = WorkDocument.GetRow(iWorkSheetIndex, iRow)
             Dim oAnswerRow As Row = AnswerDocument.GetRow(iAnswerSheetIndex, iRow)

@@ -16,9 +16,6 @@ Public Class Verifier1_2_3
         Dim answerPivotDef As PivotTableDefinition = AnswerDocument.GetPivotTableDefinition(answerSheetIndex, 0)
         If Not IsSamePivotTableDefinition(workPivotDef, answerPivotDef) Then Return False
 
-        'グラフシートの情報を取得するため、グラフシートを取得します
-        Dim workGraphSheet As Sheet = WorkDocument.GetGraphSheet
-        Dim answerGraphSheet As Sheet = AnswerDocument.GetGraphSheet
         ' The chart is looked up on the separate graph sheet by name; if the work document
         ' lacks that sheet, the check fails.
         Dim workGraphSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetGraphSheetName)

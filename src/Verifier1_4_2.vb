@@ -129,7 +129,6 @@ Public Class Verifier1_4_2
             End If
 
             Dim workStyleSheet As Stylesheet = WorkDocument.GetStyleSheet
-            Dim answerStyleSheet As Stylesheet = AnswerDocument.GetStyleSheet
 
             '日付判定
             For Each targetColumn In TargetDateColumnList
@@ -137,7 +136,6 @@ Public Class Verifier1_4_2
                 ' Elements are taken by position, so key 9 is the tenth table column on both
                 ' sides.
                 Dim workTableColumn As TableColumn = workTableColumns(targetColumn.Key)
-                Dim answerTableColumn As TableColumn = answerTableColumns(targetColumn.Key)
 
                 If workTableColumn Is Nothing Then
 
@@ -163,7 +161,6 @@ Public Class Verifier1_4_2
                             ' Rows 5 to 26 are the data cells of column J that get checked.
                             For rowIndex As Integer = 5 To 26
 
-                                Dim workCell As Cell = WorkDocument.GetCell(workSheetIndex, rowIndex, targetColumnNumber)
                                 Dim workCellFormat As CellFormat = WorkDocument.GetCellFormat(workSheetIndex, rowIndex, targetColumnNumber, False)
                                 Dim answerCellFormat As CellFormat = AnswerDocument.GetCellFormat(answerSheetIndex, rowIndex, targetColumnNumber, False)
 
@@ -190,7 +187,6 @@ Public Class Verifier1_4_2
 
                         For rowIndex As Integer = 5 To 26
 
-                            Dim workCell As Cell = WorkDocument.GetCell(workSheetIndex, rowIndex, targetColumnNumber)
                             Dim workCellFormat As CellFormat = WorkDocument.GetCellFormat(workSheetIndex, rowIndex, targetColumnNumber, False)
                             Dim answerCellFormat As CellFormat = AnswerDocument.GetCellFormat(answerSheetIndex, rowIndex, targetColumnNumber, False)
 

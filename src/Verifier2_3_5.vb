@@ -13,7 +13,6 @@ Public Class Verifier2_3_5
 
     Protected Overrides Function VerifyInner() As Boolean
         Dim work_sheet_index As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-        Dim answer_sheet_index As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
         ' シート存在なし
         If work_sheet_index < 0 Then
@@ -24,8 +23,6 @@ Public Class Verifier2_3_5
         Dim w_defined_name As DocumentFormat.OpenXml.Spreadsheet.DefinedName
         ' The name must match exactly; ordinal Equals ignores no case or width differences.
         w_defined_name = WorkDocument.GetDefinedNames(work_sheet_index).FirstOrDefault(Function(dn) DefinedName.Equals(CStr(dn.Name)))
-        Dim a_defined_name As DocumentFormat.OpenXml.Spreadsheet.DefinedName
-        a_defined_name = AnswerDocument.GetDefinedNames(answer_sheet_index).FirstOrDefault(Function(dn) DefinedName.Equals(CStr(dn.Name)))
 
         ' 名前定義なし
         If w_defined_name Is Nothing Then

@@ -42,10 +42,8 @@ Public Class Verifier4_1_1
 
         '   <MajorFont /EastAsianFont> 要素が存在しない場合
         If fontSchem_w.MajorFont Is Nothing Then Return False
-        ' MajorFont and MinorFont both derive from FontCollectionType in the SDK, so the cast only
-        ' exposes EastAsianFont.
-        Dim eAsianFont_w As EastAsianFont = CType(fontSchem_w.MajorFont, FontCollectionType).EastAsianFont
-        Dim eAsianFont_a As EastAsianFont = CType(fontSchem_a.MajorFont, FontCollectionType).EastAsianFont
+        Dim eAsianFont_w As EastAsianFont = fontSchem_w.MajorFont.EastAsianFont
+        Dim eAsianFont_a As EastAsianFont = fontSchem_a.MajorFont.EastAsianFont
 
         '    <EastAsianFont /Typeface> 要素のフォント名と異なる
         If Not IsSameVal_OpenXmlSimpleType(eAsianFont_w.Typeface, eAsianFont_a.Typeface, Nothing) Then Return False
@@ -54,8 +52,8 @@ Public Class Verifier4_1_1
         If fontSchem_w.MinorFont Is Nothing Then Return False
         ' The minor (body) font is checked the same way, so the heading and body East Asian fonts
         ' must both match.
-        Dim eAsianFont_w2 As EastAsianFont = CType(fontSchem_w.MinorFont, FontCollectionType).EastAsianFont
-        Dim eAsianFont_a2 As EastAsianFont = CType(fontSchem_a.MinorFont, FontCollectionType).EastAsianFont
+        Dim eAsianFont_w2 As EastAsianFont = fontSchem_w.MinorFont.EastAsianFont
+        Dim eAsianFont_a2 As EastAsianFont = fontSchem_a.MinorFont.EastAsianFont
 
         '    <EastAsianFont /Typeface> 要素のフォント名と異なる
         If Not IsSameVal_OpenXmlSimpleType(eAsianFont_w2.Typeface, eAsianFont_a2.Typeface, Nothing) Then Return False

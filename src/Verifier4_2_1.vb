@@ -66,9 +66,6 @@ Public Class Verifier4_2_1
   End Function
 
   Private Function IsSameCells(ByVal sheetName As String) As Boolean
-    Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(sheetName)
-    Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(sheetName)
-
     ' Rows 8 to 14 in columns A and E, plus B9, D9, F9, D13 and F13 below, must hold the same
     ' strings as the answer.
     For rowIndex = 8 To 14

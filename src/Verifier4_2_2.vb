@@ -39,7 +39,6 @@ Public Class Verifier4_2_2
     Dim condition As New List(Of String)(New String() {"A8", "A14", "B9"}) ' 入力規則セル範囲外
 
     Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-    Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
     Dim workDataValidations As DataValidations = WorkDocument.GetX14DataValidations(workSheetIndex)
 
@@ -47,7 +46,7 @@ Public Class Verifier4_2_2
       Return False
     ElseIf workDataValidations.Elements(Of DataValidation).Count(
       Function(dv As DataValidation)
-        Return SpreadsheetDocument.IsInnerCell(CType(dv.ReferenceSequence, DocumentFormat.OpenXml.OpenXmlLeafTextElement).Text, condition, False)
+        Return SpreadsheetDocument.IsInnerCell(dv.ReferenceSequence.Text, condition, False)
       End Function) > 0 Then
       Return False
     End If

@@ -21,7 +21,6 @@ Public Class Verifier4_3_4
     Protected Overrides Function VerifyInner() As Boolean
 
         Dim workSheetIndex As Integer = Me.WorkDocument.GetSheetIndex(TargetSheetName)
-        Dim answerSheetIndex As Integer = Me.AnswerDocument.GetSheetIndex(TargetSheetName)
 
         If (workSheetIndex < 0) Then
 
@@ -30,12 +29,10 @@ Public Class Verifier4_3_4
         End If
 
         Dim dn_work As DocumentFormat.OpenXml.Spreadsheet.DefinedName
-        Dim dn_answer As DocumentFormat.OpenXml.Spreadsheet.DefinedName
 
         ' Only the name defined exactly as DefinedName is matched, and only the first one found is
         ' used.
         dn_work = Me.WorkDocument.GetDefinedNames(workSheetIndex).FirstOrDefault(Function(dn) DefinedName.Equals(dn.Name))
-        dn_answer = Me.AnswerDocument.GetDefinedNames(answerSheetIndex).FirstOrDefault(Function(dn) DefinedName.Equals(dn.Name))
 
         If (dn_work Is Nothing) Then
 

@@ -50,8 +50,6 @@ Public Class Verifier4_4_4
         ' 軸ラベル
         Dim workBarChart As DocumentFormat.OpenXml.Drawing.Charts.BarChart =
             Me.WorkDocument.GetBarCharts(workSheetIndex).FirstOrDefault()
-        Dim answerBarChart As DocumentFormat.OpenXml.Drawing.Charts.BarChart =
-            Me.AnswerDocument.GetBarCharts(answerSheetIndex).FirstOrDefault()
 
         If (workBarChart Is Nothing) Then
 

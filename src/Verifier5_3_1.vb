@@ -8,7 +8,6 @@ Public Class Verifier5_3_1
 
 	Protected Overrides Function VerifyInner() As Boolean
 		Dim sheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-		Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 		If sheetIndex < 0 Then Return False
 
 		' Passes when the learner's sheet has a table with this name. Its range and columns are

@@ -30,7 +30,6 @@ Public Class Verifier5_3_5
 
     Protected Overrides Function VerifyInner() As Boolean
         Dim workSheetIndex As Integer = WorkDocument.GetSheetIndex(TargetSheetName)
-        Dim answerSheetIndex As Integer = AnswerDocument.GetSheetIndex(TargetSheetName)
 
         'GETPIVOTDATA式で格納されているセル列番号
         Dim formulaColumnNumber As Integer = SpreadsheetDocument.GetColumnNumberFromLetter("B")

@@ -71,7 +71,6 @@ Public Class Verifier5_4_3
         Dim rowNumber As Integer = 2
         'セルのスタイルや表示形式なども同一であることを確認する
         Dim workCellFormat As CellFormat = WorkDocument.GetCellFormat(workSheetIndex, rowNumber, columnNumberE, False)
-        Dim answerCellFormat As CellFormat = AnswerDocument.GetCellFormat(answerSheetIndex, rowNumber, columnNumberE, False)
         Dim workCellStyleName As String = WorkDocument.GetCellStyleName(workSheetIndex, rowNumber, columnNumberE)
         Dim answerCellStyleName As String = AnswerDocument.GetCellStyleName(answerSheetIndex, rowNumber, columnNumberE)
         ' The cell style name must equal the model's.

@@ -138,8 +138,8 @@ Public Class Application
         Private ReadOnly _lines As String()
 
         Friend Sub New(code As String)
-            Dim text As String = If(code, String.Empty).Replace(vbCrLf, vbLf).TrimEnd(ChrW(10))
-            _lines = If(text.Length = 0, {}, text.Split(ChrW(10)))
+            Dim text As String = If(code, String.Empty).Replace(vbCrLf, vbLf).TrimEnd(ControlChars.Lf)
+            _lines = If(text.Length = 0, {}, text.Split(ControlChars.Lf))
         End Sub
 
         Public ReadOnly Property CountOfLines As Integer
