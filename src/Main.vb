@@ -65,7 +65,7 @@ Public Class Main
         Catch ex As Exception
             LogUtility.WriteException(ex, TraceEventType.Critical, "Application_ThreadException Quit")
         Finally
-            Application.[Exit]()
+            Application.Exit()
         End Try
     End Sub
 

@@ -30,7 +30,7 @@ Public Class SettingsWorker5_2_5
             If (fiBackup.Exists) Then fiBackup.Delete()
             If (fi.Exists) Then fi.CopyTo(fiBackup.FullName)
         Catch ex As IOException
-            LogUtility.WriteException(ex, TraceEventType.[Error], "themefile backup")
+            LogUtility.WriteException(ex, TraceEventType.Error, "themefile backup")
         End Try
     End Sub
 
